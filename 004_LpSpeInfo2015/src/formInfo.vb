@@ -35,8 +35,8 @@ Friend Class formInfo
 							 "</body>" & vbNewLine & _
 							 "</html>")
 				FileClose(1)
-				If System.IO.File.Exists(sTempDir & "Info2.html") Then
-					brwInfo2.Navigate(New Uri(sTempDir & "Info2.html"))
+				If System.IO.File.Exists(sTempDir & "Info2.Html") Then
+					brwInfo2.Navigate(New Uri(sTempDir & "Info2.Html"))
 				End If
 		End Select
 
