@@ -266,13 +266,13 @@ Partial Class ClassExp国交省等
                     ' The first row is written without the zero check, so the sum never begins
                     ' with ＋. A first row of all zeros therefore still shows as 0 × 0.
                     mclsGijyutusya.MoveFirst()
-                    .技術者間接費.計算式 = .技術者間接費.計算式 & TenChaun(mclsGijyutusya.Quant(i)) & " × " & TenChaun(mclsGijyutusya.p(i))
+                    .技術者間接費.計算式 = .技術者間接費.計算式 & TenChaun(mclsGijyutusya.Quant(i)) & " × " & TenChaun(mclsGijyutusya.Price(i))
                     mclsGijyutusya.MoveNext()
                     Do Until mclsGijyutusya.EOF
                         ' After the first row, rows are skipped only when both the quantity and
                         ' the unit price are zero for this case.
-                        If mclsGijyutusya.p(i) <> 0 OrElse mclsGijyutusya.Quant(i) <> 0 Then
-                            .技術者間接費.計算式 = .技術者間接費.計算式 & " ＋ " & TenChaun(mclsGijyutusya.Quant(i)) & " × " & TenChaun(mclsGijyutusya.p(i))
+                        If mclsGijyutusya.Price(i) <> 0 OrElse mclsGijyutusya.Quant(i) <> 0 Then
+                            .技術者間接費.計算式 = .技術者間接費.計算式 & " ＋ " & TenChaun(mclsGijyutusya.Quant(i)) & " × " & TenChaun(mclsGijyutusya.Price(i))
                         End If
                         mclsGijyutusya.MoveNext()
                     Loop
@@ -284,11 +284,11 @@ Partial Class ClassExp国交省等
                     ' Same pattern as the list above, but for system integrator rows. Its first
                     ' row is also written unconditionally.
                     mclsGijyutusyaSI.MoveFirst()
-                    .技術者間接費.計算式 = .技術者間接費.計算式 & TenChaun(mclsGijyutusyaSI.Quant(i)) & " × " & TenChaun(mclsGijyutusyaSI.p(i))
+                    .技術者間接費.計算式 = .技術者間接費.計算式 & TenChaun(mclsGijyutusyaSI.Quant(i)) & " × " & TenChaun(mclsGijyutusyaSI.Price(i))
                     mclsGijyutusyaSI.MoveNext()
                     Do Until mclsGijyutusyaSI.EOF
-                        If mclsGijyutusyaSI.p(i) <> 0 OrElse mclsGijyutusyaSI.Quant(i) <> 0 Then
-                            .技術者間接費.計算式 = .技術者間接費.計算式 & " ＋ " & TenChaun(mclsGijyutusyaSI.Quant(i)) & " × " & TenChaun(mclsGijyutusyaSI.p(i))
+                        If mclsGijyutusyaSI.Price(i) <> 0 OrElse mclsGijyutusyaSI.Quant(i) <> 0 Then
+                            .技術者間接費.計算式 = .技術者間接費.計算式 & " ＋ " & TenChaun(mclsGijyutusyaSI.Quant(i)) & " × " & TenChaun(mclsGijyutusyaSI.Price(i))
                         End If
                         mclsGijyutusyaSI.MoveNext()
                     Loop

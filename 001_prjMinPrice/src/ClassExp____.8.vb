@@ -687,6 +687,28 @@ Partial Friend Class ClassExp国交省等
         ePrice = 1
     End Enum
 
+    Private Enum genumExpKisoMenu
+        ePerSister = 4
+        eKyoukasetsu = 5
+        eKasetsuKyouka = 6
+        ePerGeneral_Maebaraikin = 7
+        ePerGeneral_Kei_Keiyaku = 10
+        eKyouka_Umi = 11
+        ePerSister_Sabou = 13
+        eKyouka_Iji = 14
+        ePerSister_Jiki = 21
+        eShuyou_Daitoshi = 27
+        ePerSister_Daitoshi = 28
+        ePerSister_Rousan = 33
+        eSaiwaritigaku = 34
+        eKikaikanrihosei = 37
+        eShigaiti = 38
+        ePerSister_Shigaichi = 39
+        eGassan = 72
+    End Enum
+    Private Const 国交省等 As Integer = 35
+    Private Const 地区設定 As Integer = 37
+
     Private Structure mtypeDispDetail値引き
         Dim IsUsed As Boolean
         Dim AllowCur As Decimal

@@ -433,7 +433,7 @@ Friend Class DlgExpCalcKiki
             .Cols.Item("ToolTip").Width = 0
 
             RecList = gclsDbExp.DataTable("SELECT Sml, 経費Name, 経費ToolTip FROM Expenses WHERE [Big] = 1 And [Mdl] = 35 ORDER BY [ID] ;")
-            Try
+            Using RecList
                 If Not RecList Is Nothing AndAlso RecList.Rows.Count > 0 Then
                     For RR = 0 To RecList.Rows.Count - 1
                         lC = ThatsNullNum(RecList.Rows(RR)("Sml"))
@@ -446,11 +446,7 @@ Friend Class DlgExpCalcKiki
                         End If
                     Next
                 End If
-            Finally
-                If Not RecList Is Nothing Then
-                    RecList.Dispose()
-                End If
-            End Try
+            End Using
 
             ' Resizing happens only when there are two or more rows. For example, a 289-pixel
             ' client with 5 rows gives rows of 289 / 5 = 57.8, and the grid height is then
@@ -503,7 +499,7 @@ Friend Class DlgExpCalcKiki
 
             s = "SELECT Sml, 経費Name, 経費ToolTip, Field1 FROM Expenses WHERE [Big] = 1 And [Mdl] = 37 ORDER BY [ID] ;"
             RecList = gclsDbExp.DataTable(s)
-            Try
+            Using RecList
                 If Not RecList Is Nothing AndAlso RecList.Rows.Count > 0 Then
                     For RR = 0 To RecList.Rows.Count - 1
                         lC = ThatsNullNum(RecList.Rows(RR)("Sml"))
@@ -517,11 +513,7 @@ Friend Class DlgExpCalcKiki
                         End If
                     Next
                 End If
-            Finally
-                If Not RecList Is Nothing Then
-                    RecList.Dispose()
-                End If
-            End Try
+            End Using
 
             If .Rows.Count - 1 > .Rows.Fixed Then
                 Call SetGridImageAlign(gridKikiHosei, .Rows.Fixed, .Cols.Item("Opt").Index, .Rows.Count - 1, .Cols.Item("Opt").Index, ImageAlignEnum.CenterCenter)

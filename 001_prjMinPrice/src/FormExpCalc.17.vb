@@ -7,10 +7,6 @@ Partial Friend Class formExpCalc
     '--------------------------------------------------------------------------------
     '    プロパティ等
     '--------------------------------------------------------------------------------
-    ''' <summary>
-    ''' OLE color that is compared with grid cell back colors to mark cells that cannot be edited.
-    ''' </summary>
-    Private Const mlEditBackColor As Int32 = &HE0E0E0
 
     '--------------------------------------------------------------------------------
     '    Public Sub/Function機器間接費(機器損料並びに設置手間等)

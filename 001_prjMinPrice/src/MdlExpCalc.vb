@@ -1708,13 +1708,13 @@ Last:
       Select Case gnSyouhizeiRound
          Case 1
             '四捨五入
-            cResult = GW_Round(cTargetPrice * (gcSyouhizei / 100))
+            cResult = GW_Round(cTargetPrice * (gcSyouhizei / 100), 0)
          Case 2
             '切り上げ
-            cResult = RoundUp(cTargetPrice * (gcSyouhizei / 100))
+            cResult = RoundUp(cTargetPrice * (gcSyouhizei / 100), 0)
          Case Else
             '端数切り捨て
-            cResult = GW_RoundDown(cTargetPrice * (gcSyouhizei / 100))
+            cResult = GW_RoundDown(cTargetPrice * (gcSyouhizei / 100), 0)
       End Select
 
 
@@ -1738,11 +1738,11 @@ Last:
       '各種設定の処理に応じて内部処理を切り替える。
       Select Case gnSyouhizeiRound
          Case 1
-            cNoTax = GW_Round(cNoTax)
+            cNoTax = GW_Round(cNoTax, 0)
          Case 2
-            cNoTax = RoundUp(cNoTax)
+            cNoTax = RoundUp(cNoTax, 0)
          Case Else
-            cNoTax = GW_RoundDown(cNoTax)
+            cNoTax = GW_RoundDown(cNoTax, 0)
       End Select
 
       CalcSyouhizeiRemove = cTargetPrice - cNoTax

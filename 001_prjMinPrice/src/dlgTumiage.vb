@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Friend Class dlgTumiage
+Partial Friend Class dlgTumiage
     Inherits System.Windows.Forms.Form
     '---------------------------------------------------------------------------------------
     ' Procedure : cmdCancel_Click

@@ -60,7 +60,7 @@ Partial Friend Class formExpCalc
                      "ORDER BY [ID] ;"
 
             rs = gclsDbExp.DataTable(StrSQL)
-            Try
+            Using rs
                 If Not (rs Is Nothing) Then
                     If rs.Rows.Count > 0 Then
                         For i = 0 To rs.Rows.Count - 1
@@ -83,12 +83,7 @@ Partial Friend Class formExpCalc
                         Next
                     End If
                 End If
-            Finally
-                ' This runs even if filling the grid throws, so the table is always released.
-                If Not (rs Is Nothing) Then
-                    rs.Dispose()
-                End If
-            End Try
+            End Using
 
             ' Rows.Fixed is 0, so the alignment needs at least two options. With three options, 2
             ' > 0 covers rows 0 to 2. With one option, 0 > 0 skips it.
@@ -146,7 +141,7 @@ FuncError:
                      "ORDER BY [ID] ;"
 
             rs = gclsDbExp.DataTable(StrSQL)
-            Try
+            Using rs
                 If Not (rs Is Nothing) Then
                     If rs.Rows.Count > 0 Then
                         For i = 0 To rs.Rows.Count - 1
@@ -165,11 +160,7 @@ FuncError:
                         Next
                     End If
                 End If
-            Finally
-                If Not (rs Is Nothing) Then
-                    rs.Dispose()
-                End If
-            End Try
+            End Using
 
             If .Rows.Count - 1 > .Rows.Fixed Then
                 SetGridImageAlign(grid前払金割合区分, .Rows.Fixed, .Cols("Value").Index, .Rows.Count - 1, .Cols("Value").Index, C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter)
@@ -224,7 +215,7 @@ FuncError:
                      "ORDER BY [ID] ;"
 
             rs = gclsDbExp.DataTable(StrSQL)
-            Try
+            Using rs
                 If Not (rs Is Nothing) Then
                     If rs.Rows.Count > 0 Then
                         For i = 0 To rs.Rows.Count - 1
@@ -243,11 +234,7 @@ FuncError:
                         Next
                     End If
                 End If
-            Finally
-                If Not (rs Is Nothing) Then
-                    rs.Dispose()
-                End If
-            End Try
+            End Using
 
             If .Rows.Count - 1 > .Rows.Fixed Then
                 SetGridImageAlign(grid契約保障, .Rows.Fixed, .Cols("Value").Index, .Rows.Count - 1, .Cols("Value").Index, C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter)

@@ -88,7 +88,7 @@ Partial Friend Class formExpCalc
                      "WHERE [Big] = " & CStr(meExpTemp) & " And " & _
                      "[Mdl] BetWeen 150 And 169 ORDER BY [Kind], [Mdl] ;"
             dtExp = gclsDbExp.DataTable(strSQL)
-            Try
+            Using dtExp
                 If Not dtExp Is Nothing Then
                     If dtExp.Rows.Count > 0 Then
                         Dim lngMdl As Object
@@ -147,11 +147,7 @@ Partial Friend Class formExpCalc
                         Next
                     End If
                 End If
-            Finally
-                ' The Finally block disposes the table even when a grid write fails partway
-                ' through.
-                If Not dtExp Is Nothing Then dtExp.Dispose()
-            End Try
+            End Using
 
             ' Column-wide alignment is set first, so the per-column overrides in the loop below
             ' win.
@@ -281,7 +277,7 @@ LL_EXIT:
                                 "[Mdl] BetWeen 50 And 59 And [Kind] = " & CStr(Index) & " ORDER BY [Mdl] ;"
                 End Select
                 dtExp = gclsDbExp.DataTable(strSQL)
-                Try
+                Using dtExp
                     If Not dtExp Is Nothing Then
                         If dtExp.Rows.Count > 0 Then
                             For lngCount = 0 To dtExp.Rows.Count - 1
@@ -295,9 +291,7 @@ LL_EXIT:
                             Next
                         End If
                     End If
-                Finally
-                    If Not dtExp Is Nothing Then dtExp.Dispose()
-                End Try
+                End Using
 
                 SetGridAllColTextAlignFixed(.Cols, C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter)
                 SetGridAllColTextAlign(.Cols, C1.Win.C1FlexGrid.TextAlignEnum.RightCenter)

@@ -58,8 +58,6 @@ Partial Friend Class formExpCalc
 
     Private meExpTemp As genumExpDisp
 
-    Const mlEditBackColor As Integer = &HE0E0E0
-
 	
 	Dim mbHideMode As Boolean = False
 	

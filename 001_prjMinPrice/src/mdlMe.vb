@@ -175,6 +175,39 @@ Friend Module mdlMe
         e機械被災地 = 35
         eEnd = 36
     End Enum
+    Friend Enum enSeisanWaySelect As Integer
+        eshoMoveRow = genumMoveWay.e二段表示
+    End Enum
+    Friend Enum genumOTMoveWay As Integer
+        eColMove = 0
+    End Enum
+    Friend Enum EnmColNumber As Integer
+        eCalcReCodeOrder = genumMoveWay.e二段表示
+    End Enum
+    Friend Enum EnmPosition_Wf As Integer
+        eRow = 0
+    End Enum
+    Friend Enum eGHPrice As Integer
+        eNo = 0
+        eNouki = 1
+        eKakaku = 2
+        eKaisu = 3
+        eSyouhin = 4
+        eSoukesu = 5
+        eBaika = 6
+        eSiiresaki = 7
+        eKeisuu = 8
+        ekKeisu = 9
+        eStandard = 10
+        eHead1 = 11
+        es3No = 12
+        Ekumiawase = 17
+        ekumiawase2 = 18
+    End Enum
+    Friend Enum enumChkBool As Integer
+        NotCheck = 0
+        Check = 1
+    End Enum
 
     Friend Enum genumConstCalcMethod As Integer
         geConstCalcMethodNone = -1
@@ -216,6 +249,7 @@ Friend Module mdlMe
         eVer98 = 30
         eDenki = 31             '電気設備工事
         eKokudoUnit = 41
+        eExp機器間接費 = eKokudo
     End Enum
 
     '管理名比較用

@@ -14,6 +14,13 @@ Module mdlProc
     Public Enum genumSettingType As Integer
         geCurrent = 1
         geTemp = 2
+        USER = 3
+        GroupImport = USER
+        geSetLibraryFilePath = USER
+        WORK = 4
+        MinPrice = WORK
+        geOption = 5
+        glngSETTING_LONG = 6
     End Enum
 
     '''\<summary>
