@@ -206,7 +206,7 @@ Public Class BreakdownSheetImporter
                     gclsDbWork.AddData("PageNo", PageNo)
 
 
-                    For k = genumCol.eMusi To genumCol.eUnit
+                    For k = genumCol.eMusi To 39
 
                         If k = genumCol.eUnit Then
                             gclsDbWork.AddData(gsColName(k), sXls(k))

@@ -201,7 +201,7 @@ Public Class EstimateSheetImporter2
                 gclsDbWork.AddData("ReportNo", 1)
                 gclsDbWork.AddData("LineNo", LineNo)
                 gclsDbWork.AddData("PageNo", PageNo)
-                For k = genumCol.eMusi To genumCol.eUnit
+                For k = genumCol.eMusi To 39
 
                     ' The unit is passed unaltered, without Trim or DeleteDoubleSpace.
                     If k = genumCol.eUnit Then

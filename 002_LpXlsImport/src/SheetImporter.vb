@@ -227,7 +227,7 @@ Public Class SheetImporter
                                             Else
                                                 ' The unit quantity is multiplied by the level-4
                                                 ' factor and rounded to 4 places, e.g. 3.5 × 2 = 7.
-                                                ItemLine(27) = Round(dblSekisan * dblKosu, 4)
+                                                ItemLine(27) = Math.Round(dblSekisan * dblKosu, 4)
                                             End If
                                             '数量
                                             sTmp = .Cells(lHinbanCount + 3, 52).Text

@@ -47,14 +47,14 @@ Public Class XlsBreakdownImporter
 
   End Function
   '工事数量総括表Xls->MDB変換
-  Public Function ImportXls(ByRef xlsBook As Object, ByRef sSheetName As String) As Integer
+  Public Function XlsToMdb(ByRef xlsBook As Object, ByRef sSheetName As String) As Integer
 
     On Error Resume Next
 
     ' Any other sheet name reads nothing and returns 0.
     If sSheetName = "工事数量総括表" Then
       '工事数量総括表
-      ImportXls = XlsToMdbUtiwake(xlsBook, "内訳表を読込中...", "3/4", 10, 90)
+      XlsToMdb = XlsToMdbUtiwake(xlsBook, "内訳表を読込中...", "3/4", 10, 90)
     End If
 
     'エラー処理

@@ -59,6 +59,9 @@ Module XlsModule
         eTemp3
         eTableColEnd
         eColEnd
+        eYobi = eTemp3             '列ループの終わり(ExcelImporter)
+        eHiMoku = eTemp3           '列ループの終わり(XlsToMdbImporter)
+        eMei = eTemp3              '列ループの終わり(XlsReportImporter)
     End Enum
 
     Friend Enum genumReport
@@ -75,6 +78,14 @@ Module XlsModule
         eDaika5        '10
         eOther
         eEnd
+        eMeisaiNo = eUtiwake  '本工事費内訳書
+    End Enum
+
+    '明細発生区分
+    Friend Enum genumPageKubun
+        eCell = 1                       'セル
+        ePdfStreamHead_Meisaisyo = 5    '明細書
+        ePdfStreamHead_Syuusei = 6      '施工単価表
     End Enum
 
     Friend Enum genumDefListCol

@@ -603,7 +603,8 @@ Public Class XlsReportImporter
             End Select
 
 
-            If iTmp >= 0 And iTmp <= 4 Then
+            ' A row is written only when one of levels 20 to 24 has text, as in the breakdown.
+            If iTmp >= 0 And iTmp <= 4 And VB.Len(sLine(20) & sLine(21) & sLine(22) & sLine(23) & sLine(24)) > 0 Then
 
                 '内訳表処理
                 gclsDbWork.AddNew("PdfStreamHead")
@@ -879,7 +880,8 @@ Public Class XlsReportImporter
             End Select
 
 
-            If iTmp >= 0 And iTmp <= 4 Then
+            ' A row is written only when one of levels 20 to 24 has text, as in the breakdown.
+            If iTmp >= 0 And iTmp <= 4 And VB.Len(sLine(20) & sLine(21) & sLine(22) & sLine(23) & sLine(24)) > 0 Then
 
                 '内訳表処理
                 gclsDbWork.AddNew("PdfStreamHead")

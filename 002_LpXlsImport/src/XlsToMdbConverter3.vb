@@ -203,7 +203,8 @@ Public Class XlsToMdbConverter3
                             Next
                         End If
                 End Select
-                If lCol >= 0 And lCol <= 4 Then
+                ' A row is written only when one of levels 20 to 24 has text.
+                If lCol >= 0 And lCol <= 4 And Len(sLine(20) & sLine(21) & sLine(22) & sLine(23) & sLine(24)) > 0 Then
                     gclsDbWork.AddNew("PdfStreamHead")
                     gclsDbWork.AddData("ReportId", genumReport.eUtiwake)
                     gclsDbWork.AddData("ReportNo", 1)
@@ -427,7 +428,8 @@ Public Class XlsToMdbConverter3
                             Next
                         End If
                 End Select
-                If lCol >= 0 And lCol <= 4 Then
+                ' A row is written only when one of levels 20 to 24 has text.
+                If lCol >= 0 And lCol <= 4 And Len(sLine(20) & sLine(21) & sLine(22) & sLine(23) & sLine(24)) > 0 Then
                     gclsDbWork.AddNew("PdfStreamHead")
                     gclsDbWork.AddData("ReportId", genumReport.eMeisai)
                     gclsDbWork.AddData("ReportNo", lReportNoPdf)

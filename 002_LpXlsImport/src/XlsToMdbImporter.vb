@@ -193,16 +193,16 @@ Public Class XlsToMdbImporter
 
                 sText(23) = xlsSheet.Cells(lSheetRow, 1).Text '明細書名
 
-                ' lKinkoLine is not reset per line. A line with columns 1 and 2 both empty keeps
-                ' the previous line's value and is stored or skipped the same way. 3 marks a
-                ' heading line (column 1 only) and 4 marks a named item.
+                ' lKinkoLine is reset per line, so a line with columns 1 and 2 both empty is
+                ' skipped. 3 marks a heading line (column 1 only) and 4 marks a named item.
+                lKinkoLine = -1
                 If Len(sText(23)) > 0 Then
                     lKinkoLine = 3
                 End If
 
                 ' This test only matches when lKinkoLine is 3, and then it checks the heading just
-                ' read. A heading starting with "＊" sets -1, so this line and any following blank
-                ' lines are skipped. Other values point at cells already cleared or set to "0",
+                ' read. A heading starting with "＊" sets -1, so this line is skipped. Other values
+                ' point at cells already cleared or set to "0",
                 ' which never match.
                 If Left(sText(20 + lKinkoLine), 1) = "＊" Then
                     lKinkoLine = -1

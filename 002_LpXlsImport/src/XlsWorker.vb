@@ -405,10 +405,9 @@ Public Class XlsWorker
 		'ファイル名にファイル名要素が含まれていればその部分を外す
 		For i = 0 To UBound(sFileNames)
 			If Len(sFileNames(i)) > 0 Then
-				' The upper-cased tail of the name is compared with the suffix as given, so a
-				' suffix matches only if it is written in upper case. Example: "ABC_A" with suffix
-				' "_A" leaves base "ABC", and each suffix is then re-appended.
-				If UCase(Right(sFileName, Len(sFileNames(i)))) = sFileNames(i) Then
+				' The tail of the name is compared with the suffix, both upper-cased. Example:
+				' "ABC_A" with suffix "_A" leaves base "ABC", and each suffix is then re-appended.
+				If UCase(Right(sFileName, Len(sFileNames(i)))) = UCase(sFileNames(i)) Then
 					sFileName = Left(sFileName, Len(sFileName) - Len(sFileNames(i)))
 				End If
 			End If

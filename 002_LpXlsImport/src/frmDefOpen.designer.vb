@@ -52,7 +52,6 @@
 		Me.cmdOK.UseVisualStyleBackColor = False
 		Me.cmdHelp.BackColor = System.Drawing.SystemColors.Control
 		Me.cmdHelp.Cursor = System.Windows.Forms.Cursors.Default
-        Me.cmdHelp.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.cmdHelp.Font = New System.Drawing.Font("ＭＳ ゴシック", 9!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
 		Me.cmdHelp.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.cmdHelp.Location = New System.Drawing.Point(11, 456)
@@ -111,7 +110,7 @@
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
 		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
 		Me.BackColor = System.Drawing.SystemColors.Control
-        Me.CancelButton = Me.cmdHelp
+        Me.CancelButton = Me.cmdCancel
 		Me.ClientSize = New System.Drawing.Size(621, 490)
 		Me.Controls.Add(Me.cmdOK)
 		Me.Controls.Add(Me.cmdHelp)

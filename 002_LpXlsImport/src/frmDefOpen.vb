@@ -55,8 +55,9 @@ On Error Resume Next
     Private Sub frmDefOpen_FormClosing(ByVal eventSender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 On Error Resume Next
 		
-		' A close by the user reports Cancel; callers should check Cancel before reading DefId.
-		If e.CloseReason = Windows.Forms.CloseReason.UserClosing Then
+		' A close by the user reports Cancel; callers should check Cancel before reading DefId. Mono
+		' reports UserClosing for the close that OK's DialogResult starts too, so OK is left alone.
+		If e.CloseReason = Windows.Forms.CloseReason.UserClosing AndAlso Me.DialogResult <> Windows.Forms.DialogResult.OK Then
 			mbCancel = True
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
 		End If
@@ -360,8 +361,6 @@ On Error Resume Next
 			
 			Call Help.ShowHelp(Me, gsMLAppPath & "Help\BookDef.chm", HelpNavigator.TopicId, sRet)
 		End If
-        ' The designer gives this button DialogResult Cancel, and the click sets that on the form
-        ' first; resetting it to None keeps the dialog open after the help opens.
         Me.DialogResult = Windows.Forms.DialogResult.None
 If Err.Number Then Err.Clear()
 	End Sub
