@@ -361,7 +361,7 @@ Partial Friend Class clsPdfDef
                             vStack(lStackCount - 2 - 1) = DeleteRange(vStack(lStackCount - 2 - 1), vStack(lStackCount - 1 - 1), vStack(lStackCount - 1))
                             lStackCount = lStackCount - 2
                         Case "DELETECRLF"
-                            DeleteCrLf(vStack(lStackCount - 1))
+                            vStack(lStackCount - 1) = DeleteCrLf(vStack(lStackCount - 1))
                         Case "REGFIND"
 
                             '3つの文字列が必要なはずであるが 2つをパラメータ化してある
