@@ -173,8 +173,8 @@ Friend Class DlgExpCalcKiki
                     ReDim Preserve lQ1A(lS2Max - 1)
                     ReDim Preserve lQS1A(lS2Max - 1)
                     sCodeA(lS2Max - 1) = CStr(.Item(i, "Code"))
-                    lQ1A(lSMax - 1) = CDec(.Item(i, "Q1"))
-                    lQS1A(lSMax - 1) = CDec(.Item(i, "QS1"))
+                    lQ1A(lS2Max - 1) = CDec(.Item(i, "Q1"))
+                    lQS1A(lS2Max - 1) = CDec(.Item(i, "QS1"))
                 End If
             Next i
         End With

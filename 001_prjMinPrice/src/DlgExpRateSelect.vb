@@ -326,7 +326,7 @@ ErrorHandler:
         On Error Resume Next
 		' Only a close started by the user discards the selection. Closes triggered in code keep
 		' mExpSelect.
-		If eventArgs.CloseReason = System.Windows.Forms.CloseReason.UserClosing Then
+		If eventArgs.CloseReason = System.Windows.Forms.CloseReason.UserClosing AndAlso DialogResult <> System.Windows.Forms.DialogResult.OK Then
             mExpSelect = genumExpDisp.eNone
         End If
         If Err.Number <> 0 Then Err.Clear()

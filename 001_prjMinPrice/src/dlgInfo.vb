@@ -233,7 +233,7 @@ Friend Class dlgInfo
         ' All ten old values are read before slot 0 is overwritten, because the shift below
         ' depends on the previous contents.
         For i = 0 To 9
-            sOrder(i) = GetDBSettingStrValue(genumSettingType.geOption, "制限価格sOrderList" & VB6.Format(i), True, "")
+            sOrder(i) = GetDBSettingStrValue(genumSettingType.geOption, "制限価格sOrderList" & VB6.Format(i), False, "")
         Next
         Call SaveDBSetting(genumSettingType.geOption, "制限価格sOrderList0", cboOrder.Text, -999999999, False)
 
@@ -244,7 +244,7 @@ Friend Class dlgInfo
             ' and then empty slots.
             If sOrder(i) = cboOrder.Text Then
             Else
-                Call SaveDBSetting(genumSettingType.geOption, "制限価格sOrderList" & VB6.Format(j), sOrder(i), -999999999, True)
+                Call SaveDBSetting(genumSettingType.geOption, "制限価格sOrderList" & VB6.Format(j), sOrder(i), -999999999, False)
                 j = j + 1
                 ' Slot 0 is already used, so at most nine old entries carry over and the oldest
                 ' one drops off.
@@ -266,7 +266,7 @@ Friend Class dlgInfo
         cboOrder.Items.Clear()
 
         For i = 0 To 9
-            sVal = GetDBSettingStrValue(genumSettingType.geOption, "制限価格sOrderList" & VB6.Format(i), True, "")
+            sVal = GetDBSettingStrValue(genumSettingType.geOption, "制限価格sOrderList" & VB6.Format(i), False, "")
             If sVal <> "" Then
                 cboOrder.Items.Add(sVal)
             End If

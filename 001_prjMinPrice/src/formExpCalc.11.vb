@@ -259,11 +259,17 @@ Partial Friend Class formExpCalc
         Me.cboDouroIji.Visible = False
         Me.cboDaitoshi.Visible = False
         Me.chk機器間接費.Visible = False
+        Me.cmd機器間接費.Visible = False
+        Me.chkHisaiRoumu.Visible = False
+        Me.cmd冬季.Visible = False
+        ' The form is reused for each kind, so the marks of the kind shown before are cleared too.
+        Me.chk輸送.Tag = "" : Me.chkSabou.Tag = "" : Me.lblDouroIji.Tag = "" : Me.cboDaitoshi.Tag = ""
+        Me.chk機器間接費.Tag = "" : Me.chkHisaiRoumu.Tag = "" : Me.chkImageUp.Tag = "" : Me.chkTax.Tag = ""
 
         Dim sSQL As String
         sSQL = "SELECT Mdl, 経費Name, 経費ToolTip FROM Expenses" _
              & " WHERE [Big] = " & meExpTemp _
-             & " And ([Mdl] = 8" _
+             & " And ([Mdl] = 9" _
              & " OR [Mdl] = 11" _
              & " OR [Mdl] = 13" _
              & " OR [Mdl] = 14" _

@@ -595,8 +595,9 @@ Partial Friend Class formExpCalc
 		If chk機器間接費.Tag = "1" Then
 			chk機器間接費.SetBounds(rct.X, rct.Y, rct.Width, rct.Height)
 			rct.Y = rct.Y + rct.Height + 2
-			' The button is indented 16 px under its checkbox and has a fixed size of 120 × 20.
-			cmd機器間接費.SetBounds(rct.X + 16, rct.Y, 120, 20)
+			' The button is indented 16 px under its checkbox and has a fixed size of 120 × 24 (its
+			' designer height; at 20 Mono draws no caption). It still ends above cmd冬季's bottom + 10.
+			cmd機器間接費.SetBounds(rct.X + 16, rct.Y, 120, 24)
 		End If
 
 		gridOther.Visible = False

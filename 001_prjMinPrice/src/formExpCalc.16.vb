@@ -623,17 +623,17 @@ Partial Friend Class formExpCalc
         'それぞれの場合での設定
         While gclsDataExp.NoMatch = False
 
-            ' Only records with Mdl 21 to 26 are read. Mdl 22 falls in the range but has no case,
-            ' so it is ignored.
-            If gclsDataExp.Mdl >= 21 And gclsDataExp.Mdl <= 26 Then
+            ' Only records with Mdl 9 and 21 to 26 are read, under the keys Save_施工時期補正 writes them.
+            If gclsDataExp.Mdl = 9 Or (gclsDataExp.Mdl >= 21 And gclsDataExp.Mdl <= 26) Then
 
                 Select Case gclsDataExp.Mdl
                     Case 21
-                        mn施工時期補正.補正.補正Index = gclsDataExp.Sml
                         mn施工時期補正.補正.補正率 = gclsDataExp.Result
                         mn施工時期補正.補正.補正Title = gclsDataExp.LclStr1
                         mn施工時期補正.補正.補正方法 = gclsDataExp.LclStr2
-                    Case 23
+                    Case 22
+                        mn施工時期補正.補正.補正Index = gclsDataExp.Result
+                    Case 9
                         mn施工時期補正.cboTiiki_ItemData = gclsDataExp.Result
                     Case 24
                         ' A value CDate cannot parse jumps to L1. Later saved records are then not

@@ -200,7 +200,8 @@ Partial Friend Class formExpCalc
 						End Select
 
 						If iMdl <> -1 Then
-							If gclsDataExp.FindFirst(ieOpt, iMdl, -999999, -1, 0) Then
+							' 施工時期補正 (Mdl 21) keeps its rate per Kind 0-3; the method chosen is saved under Mdl 22.
+							If gclsDataExp.FindFirst(ieOpt, IIf(iMdl = 21, 22, iMdl), -999999, -1, 0) Then
 								iSml = CInt(gclsDataExp.Result)
 								' Result of the Mdl 2 record, kept for the eDouro check at i = 9.
 								If i = 0 And ieOpt = genumExpDisp.eDouro Then iMax = iSml   '道路の場合「Max」を保持「維持補正」「かかり増し」両方HITさせるため。

@@ -223,8 +223,9 @@ L0:
 #Region "形式的に配置"
     Private Sub DlgExpCalc_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         On Error Resume Next
-        ' Only a user close clears the template. Closing from code leaves meExpTemp unchanged.
-        If e.CloseReason = CloseReason.UserClosing Then meExpTemp = mdlMe.genumExpDisp.eNone
+        ' Only a user close clears the template. Closing from code leaves meExpTemp unchanged (Mono reports
+        ' UserClosing also for the close that DialogResult OK makes).
+        If e.CloseReason = CloseReason.UserClosing AndAlso DialogResult <> DialogResult.OK Then meExpTemp = mdlMe.genumExpDisp.eNone
         If Err.Number <> 0 Then Err.Clear()
     End Sub
 #End Region

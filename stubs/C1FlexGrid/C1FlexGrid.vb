@@ -944,7 +944,7 @@ Namespace C1.Win.C1FlexGrid
 			Return If(col < FixedColCount, p(col), p(col) - mScrollX)
 		End Function
 
-		''' <summary>Width of a column on screen; ExtendLastCol widens the last visible column to the edge.</summary>
+		''' <summary>Width of a column on screen; ExtendLastCol widens the last visible column that has a width to the edge.</summary>
 		Private Function ColW(ByVal col As Integer) As Integer
 			If Not mCols(col).Visible Then Return 0
 			Dim w As Integer = mCols.ItemSize(col)
@@ -961,7 +961,7 @@ Namespace C1.Win.C1FlexGrid
 
 		Private Function LastVisibleCol() As Integer
 			For c As Integer = mCols.Count - 1 To 0 Step -1
-				If mCols(c).Visible Then Return c
+				If mCols(c).Visible AndAlso mCols.ItemSize(c) > 0 Then Return c
 			Next
 			Return -1
 		End Function
@@ -1149,12 +1149,14 @@ Namespace C1.Win.C1FlexGrid
 		Private Sub SizeRow(ByVal g As Graphics, ByVal row As Integer, ByVal extra As Integer, Optional ByVal c1 As Integer = 0, Optional ByVal c2 As Integer = Integer.MaxValue)
 			Dim h As Integer = 0
 			For c As Integer = Math.Max(0, c1) To Math.Min(mCols.Count - 1, c2)
-				If Not mCols(c).Visible Then Continue For
+				' Text wraps at the width the column shows (ExtendLastCol included); a column of no width shows nothing.
+				Dim w As Integer = ColW(c)
+				If w <= 0 Then Continue For
 				Dim t As String = CellText(row, c)
 				Dim s As CellStyle = BuildDisplayStyle(row, c, False)
 				Dim sz As SizeF
 				If s.WordWrap Then
-					sz = g.MeasureString(If(t.Length = 0, "X", t), s.Font, Math.Max(1, mCols.ItemSize(c) - 4))
+					sz = g.MeasureString(If(t.Length = 0, "X", t), s.Font, Math.Max(1, w - 4))
 				Else
 					sz = g.MeasureString(If(t.Length = 0, "X", t), s.Font)
 				End If
