@@ -204,7 +204,7 @@ Public Class clsSpecialB
                 ' Preset to -2, so a dialog closed without setting a result reads as cancel at the
                 ' check below.
                 frmSpecials(1).gnResult = -2
-                frmSpecials(1).ShowDialog()
+                G_ShowDialog(frmSpecials(1), Nothing)
             End If
 
             Cursor.Current = Cursors.WaitCursor
@@ -212,7 +212,7 @@ Public Class clsSpecialB
             gsProcName = sProcName & " (代価表を作成中...)"
 
             If (frmSpecials(1).gnResult = -2) Then
-                ShowForm = "-2"
+                rtnString = "-2"
             Else
                 ' Runs from the last form down to form 1, so later-opened forms update and output
                 ' before form 1.

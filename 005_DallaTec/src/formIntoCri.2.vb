@@ -120,7 +120,6 @@ Partial Friend Class formIntoCri
 		sSql = "SELECT ID FROM _Public WHERE (" & "[ID] BETWEEN " & nStart & " AND " & nEnd & ") AND " & "      [LclStr1] = '" & VB.Replace(sFind, "'", "''") & "';"
 		
 		rs = gclsDbWork.DataTable(sSql)
-		Try 
 			
 			If Not rs Is Nothing Then
 				If rs.Rows.Count > 0 Then
@@ -134,16 +133,13 @@ Partial Friend Class formIntoCri
 				End If
 			End If
 			
-		Finally 
 			If Not rs Is Nothing Then rs.Dispose()
-		End Try
 		' With no match, the row at nEnd, the oldest, is dropped to make room.
 		sSql = "DELETE * FROM _Public WHERE [ID] = " & nEnd & ";"
 		gclsDbWork.Execute(sSql)
 		'レコード繰り下げ
 		sSql = "SELECT * FROM _Public WHERE [ID] >= " & nStart & " AND [ID] < " & nEnd & " ORDER BY [ID] DESC;"
 		rs2 = gclsDbWork.DataTable(sSql)
-		Try 
 			If Not rs2 Is Nothing Then
 				If rs2.Rows.Count > 0 Then
 					i = 0
@@ -156,9 +152,7 @@ Partial Friend Class formIntoCri
 				End If
 			End If
 			
-		Finally 
 			If Not rs2 Is Nothing Then rs2.Dispose()
-		End Try
 		' The search text always goes in at nStart, the newest slot.
 		sSql = "INSERT INTO _Public(ID, Result, LclStr1) VALUES (" & nStart & " , 0, '" & VB.Replace(sFind, "'", "''") & "');"
 		gclsDbWork.Execute(sSql)

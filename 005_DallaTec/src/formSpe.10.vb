@@ -156,7 +156,9 @@ Partial Friend Class formSpe
         On Error Resume Next
 		' A user close is always cancelled. It goes through the cancel handler when that is
 		' allowed, and otherwise only beeps. Other close reasons pass through.
-		If eventArgs.CloseReason = CloseReason.UserClosing Then
+		' A form already hidden by OK or Cancel is not a user close (Mono raises FormClosing when the hidden
+		' modal form's ShowDialog ends).
+		If eventArgs.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
             eventArgs.Cancel = True
             If cmdCancel.Enabled Or gbStaffMode Then
                 'キャンセルが有効なら本来のキャンセル処理へ

@@ -79,14 +79,14 @@ Partial Friend Class formSpe
 
                 Else
 
-                    Dim cbo As ComboBox = obj
+                    Dim cbo As ListBox = obj
 
                     With cbo
                         Dim iIdx As Short
 
-                        For iIdx = 0 To obj.Item.Count - 1
-                            If obj.ItemData(iIdx) = CShort(vValue) Then
-                                obj.ListIndex = iIdx
+                        For iIdx = 0 To .Items.Count - 1
+                            If .Items(iIdx).ItemData = CShort(vValue) Then
+                                .SelectedIndex = iIdx
                                 Exit For
                             End If
                         Next iIdx
@@ -95,7 +95,7 @@ Partial Friend Class formSpe
                 End If
 
             Case mdlSpe.genmProperty.eListIndex
-                obj.ListIndex = vValue
+                If TypeOf obj Is userOptionBox Then obj.ListIndex = vValue Else obj.SelectedIndex = vValue
 
             Case mdlSpe.genmProperty.eCaption
                 ' Only the form's own caption gets the staff-mode suffix.
@@ -116,7 +116,7 @@ Partial Friend Class formSpe
                 obj.Text = vValue
 
             Case mdlSpe.genmProperty.eTitleBold
-                obj.FontBold = vValue
+                obj.Font = New System.Drawing.Font(CType(obj.Font, System.Drawing.Font), IIf(mdlSpeProc.GetBool(vValue), FontStyle.Bold, FontStyle.Regular))
 
             Case mdlSpe.genmProperty.eHead
                 obj.Text = vValue
@@ -234,10 +234,10 @@ Partial Friend Class formSpe
                 ' restores regular style. Font name and size are kept in both cases.
                 If Len(vValue) Then
                     obj.Font = New System.Drawing.Font(ThatsNull(obj.Font.Name), CSng(ThatsNullCur(obj.Font.Size, 0)), FontStyle.Underline)
-                    obj.Cursor.Current = System.Windows.Forms.Cursors.Help
+                    obj.Cursor = System.Windows.Forms.Cursors.Help
                 Else
                     obj.Font = New System.Drawing.Font(ThatsNull(obj.Font.Name), CSng(ThatsNullCur(obj.Font.Size, 0)), FontStyle.Regular)
-                    obj.Cursor.Current = System.Windows.Forms.Cursors.Default
+                    obj.Cursor = System.Windows.Forms.Cursors.Default
                 End If
 
             Case mdlSpe.genmProperty.eLimit
@@ -324,7 +324,7 @@ Partial Friend Class formSpe
 
                     For i = 1 To obj.Rows.Count - 1
 
-                        If obj.TextMatrix(i, 1) = vValue Then
+                        If obj(i, "CODE") = vValue Then
                             Exit For
                         End If
 
@@ -335,7 +335,7 @@ Partial Friend Class formSpe
                     If i > obj.Rows.Count - 1 Then
 
                         i = 1
-                        obj.TextMatrix(i, obj.ColIndex("CODE")) = vValue
+                        obj(i, "CODE") = vValue
 
                     End If
 
@@ -344,9 +344,7 @@ Partial Friend Class formSpe
                     obj.Row = 0
                     obj.Row = i
 
-                    Dim vFlag As Object = obj.RowIsVisible(i)
-
-                    If vFlag = False Then
+                    If i < obj.TopRow Or i > obj.BottomRow Then
                         obj.TopRow = i
                     End If
 
@@ -363,9 +361,9 @@ Partial Friend Class formSpe
                             ' writes n columns to the right, so the grid columns must follow the
                             ' enum order. Only the current row is written, and only the price
                             ' passes through GetNumFormat.
-                            obj.TextMatrix(obj.Row, obj.ColIndex("NAME") + eProperty - mdlSpe.genmProperty.eCName) = GetNumFormat(vValue)
+                            obj(obj.Row, obj.Cols("NAME").Index + eProperty - mdlSpe.genmProperty.eCName) = GetNumFormat(vValue)
                         Else
-                            obj.TextMatrix(obj.Row, obj.ColIndex("NAME") + eProperty - mdlSpe.genmProperty.eCName) = vValue
+                            obj(obj.Row, obj.Cols("NAME").Index + eProperty - mdlSpe.genmProperty.eCName) = vValue
                         End If
                     End If
                 End With

@@ -238,7 +238,7 @@ ErrorHandler:
 								'UPGRADE_WARNING: オブジェクト vValue のメソッド Clear に関する問題をすべて解決するにはクリックしてください。 詳細については、'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"' をクリックしてください。
 								vValue.Clear()
 							End If
-                            vValue.AddItem(ProcCalc(mcCtr(nCtrNo, 2).Item(c)))
+                            vValue.AddItem(ProcCalc(mcCtr(nCtrNo, 2)(c)))
                             'UPGRADE_WARNING: オブジェクト vValue のメソッド ItemEnabled に関する問題をすべて解決するにはクリックしてください。 詳細については、'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"' をクリックしてください。
 							vValue.ItemEnabled(c) = False
 							'UPGRADE_WARNING: オブジェクト vValue のプロパティ ItemData の設定に関する問題をすべて解決するにはクリックしてください。 詳細については、'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"' をクリックしてください。

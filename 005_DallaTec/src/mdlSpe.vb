@@ -183,6 +183,7 @@ Module mdlSpe
     Friend Enum genumSettingType As System.Int32
         eSave = 1
         eTemp = 2
+        LpSpeString = 3     '親アプリの DataTableWorkSetting（Type 列）での特殊代価の設定
     End Enum
 
     Friend Enum genmProperty As System.Int32
@@ -233,6 +234,34 @@ Module mdlSpe
         eWidth = 44
         eHistory = 45
         ePropertyEnd = 46
+        '別の版の名前（同じ番号）
+        eControl = 1
+        eDecimal = 7
+        eMustInput = 11     'CheckInputErr: 枠と項目が表示・有効で、
+        eLink = 13
+        eDataSource = 15
+        ePackFlag = 20      'Limit が偽（題名が赤）の項目を入力エラーにする
+        eCalcHeight = 23
+        efCode = 25
+        efName = 26
+        efStand = 27
+        efUnit = 28
+        efPrice = 29
+        eFSpe = 30
+        eList = 31
+        eMulti = 42
+        eUnitQty = 45
+        eButtonSize = 45
+    End Enum
+
+    'グリッドの配置（genmProperty.eFSpe = ePosition の値）
+    Friend Enum genmFSpe As System.Int32
+        eNormal = 0
+        ePicLeft = 1
+        ePicRight = 2
+        ePicUnder = 3
+        eValUp = 4
+        eValUnder = 5
     End Enum
 
     '------------------------------------------------------------------------------------------------------------------------------------
@@ -407,6 +436,7 @@ Module mdlSpe
         eRoumu = 1
         eSizaiSekisan = 2
         eSizaiKensetu = 5
+        eComposite = 5      '建設物価（Cri_KB）
         eKikai = 6
         eOther = 7
         eExterior = 3
@@ -445,7 +475,7 @@ Module mdlSpe
         End If
         If bVisible Then
             frmSpecials(nFrmNo).TopMost = True
-            frmSpecials(nFrmNo).ShowDialog(gfrmParent)
+            G_ShowDialog(frmSpecials(nFrmNo), gfrmParent)
         Else
             frmSpecials(nFrmNo).Visible = False
             ' And binds tighter than Or: any form after the first qualifies, and the first
@@ -455,7 +485,8 @@ Module mdlSpe
                 frmSpecials(nFrmNo).cmdOK_Click(frmSpecials(nFrmNo), New System.EventArgs())
             End If
             ' The result is cleared so a later hidden call does not see the outcome of this one.
-            frmSpecials(nFrmNo).gnResult = 0
+            ' A form whose OK stopped on an input error has no new code and keeps its result.
+            If Len(frmSpecials(nFrmNo).gsNewValCode) <> 0 Then frmSpecials(nFrmNo).gnResult = 0
         End If
         Return nFrmNo
     End Function
