@@ -498,4 +498,9 @@ ErrorHandler:
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		
 	End Sub
+
+	' Mono の ShowDialog は、一度 Show して隠したフォームを無効のまま出すので、表示されたら有効に戻す
+	Private Sub formPlantCalc_VisibleChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.VisibleChanged
+		If Me.Visible Then Me.Enabled = True
+	End Sub
 End Class

@@ -294,11 +294,33 @@ Final:
     End Function
 
     Public Sub MakeDefaultHistory(ByVal sSpeCode As String, ByVal sValCode As String)
+        Dim bOwnDb(3) As Boolean
+        Dim bBuild As Boolean
 
         gsSep = Chr(1)
 
         gsSpeCodeOya = sSpeCode
         gClsSpe = Me      '--- 複数代価対応
+
+        ' Outside ShowForm no sheet is open, so the one asked for is built hidden, after the same
+        ' preparation ShowForm makes (databases from the paths, parent info, property order).
+        bBuild = (GN_FrmNo(sSpeCode) = 0)
+        If bBuild Then
+            bOwnDb(0) = OpenDb(gclsDbCri, gsDbCriPath)
+            bOwnDb(1) = OpenDb(gclsDbVal, gsDbValPath)
+            bOwnDb(2) = OpenDb(gclsDbSet, gsDbSetPath)
+            bOwnDb(3) = OpenDb(gclsDbWork, gsDbWorkPath)
+            Call GetParentInfo()
+            Call InitCriCodeRange()
+            Call InitColor()
+            Call M_SetPropertyOrder()
+            gsAutoCalcCondition = ""
+            gnSpeCount = 1
+            ReDim frmSpecials(1)
+            frmSpecials(1) = New formSpe
+            frmSpecials(1).gsSpeCode = sSpeCode
+            frmSpecials(1).gsValCode = sValCode
+        End If
 
         ' Every open form matching both codes gets a default history. gClsSpe is set only for the
         ' length of this loop.
@@ -310,9 +332,27 @@ Final:
             End If
         Next nIdx
 
+        If bBuild Then
+            G_DelSpe()
+            If bOwnDb(0) Then gclsDbCri.ConnectionClose("", True) : gclsDbCri.ConnectionDispose() : gclsDbCri = Nothing
+            If bOwnDb(1) Then gclsDbVal.ConnectionClose("", True) : gclsDbVal.ConnectionDispose() : gclsDbVal = Nothing
+            If bOwnDb(2) Then gclsDbSet.ConnectionClose("", True) : gclsDbSet.ConnectionDispose() : gclsDbSet = Nothing
+            If bOwnDb(3) Then gclsDbWork.ConnectionClose("", True) : gclsDbWork.ConnectionDispose() : gclsDbWork = Nothing
+        End If
+
         gClsSpe = Nothing
 
     End Sub
+
+    ''' <summary>
+    ''' Opens a database given only by its path, as ShowForm does. True when this call opened it.
+    ''' </summary>
+    Private Function OpenDb(ByRef clsDb As ClassHandleDatabase, ByVal sPath As String) As Boolean
+        If clsDb IsNot Nothing OrElse Len(sPath) = 0 Then Return False
+        clsDb = New ClassHandleDatabase
+        clsDb.ConnectionPath = sPath
+        Return True
+    End Function
 
     ''' <summary>
     ''' An existing wrapper is reused. The path is then taken from the connection, replacing any

@@ -533,8 +533,8 @@ cmdOKButton_ClickErr:
     End Sub
     Private Sub formIntoCri_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Only a close by the user clears the result. Closing through the DialogResult set in
-        ' cmdOK_Click keeps msCriDetail.
-        If eventArgs.CloseReason = System.Windows.Forms.CloseReason.UserClosing Then
+        ' cmdOK_Click keeps msCriDetail (Mono reports that close as UserClosing too).
+        If eventArgs.CloseReason = System.Windows.Forms.CloseReason.UserClosing AndAlso Me.DialogResult <> System.Windows.Forms.DialogResult.OK Then
             msCriDetail = ""
             mnFindStop = 2
         End If

@@ -149,13 +149,14 @@ ErrorHandler:
                 ' The code range test is a string comparison. For example, '1410000001' falls
                 ' inside '1405'..'1425' and is hidden, but '1425000001' sorts after '1425' and is
                 ' still listed.
-                sSQL = "LEN([Code])>=9 AND LEN([Code])<=14 AND NOT([Code]>='1405' AND [Code]<='1425') ORDER BY [Code];"
+                sSQL = "LEN([Code])>=9 AND LEN([Code])<=14 AND NOT([Code]>='1405' AND [Code]<='1425')"
             Else
                 ' Non-staff users also do not see 11-character codes whose specification contains
                 ' '⇒'.
-                sSQL = "LEN([Code])>=9 AND LEN([Code])<=14 AND NOT([Code]>='1405' AND [Code]<='1425') AND (ISNULL([cStand]) OR NOT(LEN([Code])=11 AND INSTR([cStand],'⇒')>0)) ORDER BY [Code];"
+                sSQL = "LEN([Code])>=9 AND LEN([Code])<=14 AND NOT([Code]>='1405' AND [Code]<='1425') AND ([cStand] IS NULL OR NOT(LEN([Code])=11 AND [cStand] LIKE '%⇒%'))"
             End If
-            rowsFind = gdtUsedCri.Select(sSQL)
+            ' A DataTable filter takes no ORDER BY, ISNULL(x) or INSTR: the order is the second argument.
+            rowsFind = gdtUsedCri.Select(sSQL, "[Code]")
             If Not rowsFind Is Nothing AndAlso rowsFind.Length > 0 Then
                 .Rows.Count += rowsFind.Length
 

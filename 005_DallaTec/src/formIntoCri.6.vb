@@ -326,6 +326,9 @@ Partial Friend Class formIntoCri
         Else
             Call LoadMade()
             optMade0.Checked = True
+            ' Resize runs Load before the Load event too; the second time Checked does not change,
+            ' so the filter for the reloaded rows is applied here.
+            optMade_CheckedChanged(optMade0, New System.EventArgs())
         End If
 
         '-----------------------------------------------------------------------

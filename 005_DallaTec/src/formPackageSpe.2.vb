@@ -232,6 +232,7 @@ Partial Public Class formPackageSpe
 
                     If mudObjects(lObj).sUnitText.Length > 0 Then
                         objLblUnit = MakeObjectLabel(mudObjects(lObj).sUnitText, 0, lPointControl + 4, 0)
+                        mudObjects(lObj).objLabelUnit = objLblUnit
 
                         If mudObjects(lObj).cWidth = 0 Then
                             objTxt.Width = objTxt.Width - objLblUnit.Width - lSpaceHorizontal
@@ -257,6 +258,7 @@ Partial Public Class formPackageSpe
 
                     If mudObjects(lObj).sUnitText.Length > 0 Then
                         objLblUnitLabel = MakeObjectLabel(mudObjects(lObj).sUnitText, 0, lPointControl + 4, 0)
+                        mudObjects(lObj).objLabelUnit = objLblUnitLabel
 
                         If mudObjects(lObj).cWidth = 0 Then
                             objLblFlat.Width = objLblFlat.Width - objLblUnitLabel.Width - lSpaceHorizontal

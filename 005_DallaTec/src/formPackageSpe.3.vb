@@ -211,12 +211,16 @@ Partial Public Class formPackageSpe
         If nIdx = -1 Then
             Exit Sub
         End If
-        ' Every later control is restacked under the one before it. Example: previous top 100,
-        ' height 40 puts the label at 152 and the control at 148.
+        ' Every later row is moved as a whole under the one before it, with its unit label and
+        ' check box. A row starts at its control (label 4 lower) or, for a grid, 4 above its label.
+        ' Example: previous top 100, height 40 puts the control at 148 and the label at 152.
         For j = nIdx + 1 To 8
             If Not (mudObjects(j).objSelf Is Nothing) Then
-                mudObjects(j).objLabel.Top = mudObjects(j - 1).objSelf.Top + mudObjects(j - 1).objSelf.Height + 12
-                mudObjects(j).objSelf.top = mudObjects(j - 1).objSelf.top + mudObjects(j - 1).objSelf.height + 8
+                Dim nShift As Integer = mudObjects(j - 1).objSelf.top + mudObjects(j - 1).objSelf.height + 8 - Math.Min(mudObjects(j).objLabel.Top - 4, mudObjects(j).objSelf.top)
+                mudObjects(j).objLabel.Top += nShift
+                mudObjects(j).objSelf.top += nShift
+                If mudObjects(j).objCheckCri IsNot Nothing Then mudObjects(j).objCheckCri.Top += nShift
+                If mudObjects(j).objLabelUnit IsNot Nothing Then mudObjects(j).objLabelUnit.Top += nShift
                 nNextTop = mudObjects(j).objSelf.top + mudObjects(j).objSelf.height
             End If
         Next j

@@ -6,12 +6,16 @@ CREATE TABLE SpeHistory ([Special] TEXT(12), [Code] TEXT(120), [History] MEMO, [
 CREATE TABLE Val010 ([Special] TEXT(12), [Code] TEXT(120), [vName] TEXT(128), [vStand] TEXT(128), [vQuite] TEXT(20),
     [vUnit] TEXT(8), [Zappi] TEXT(20), [OutLine] TEXT(255), [ReCode] TEXT(120), [UserCode] TEXT(20), [Reference] TEXT(255),
     [MakeDay] TEXT(20), [Search1] TEXT(50), [Search2] TEXT(50), [Search3] TEXT(50), [vStand2] TEXT(128), [Message1] MEMO,
-    [Message2] MEMO, [JPer] DOUBLE, [ChangeCode] TEXT(2));
-CREATE TABLE Val010s ([ValCode] TEXT(120), [Zappi] TEXT(20), [ID] SHORT, [Code] TEXT(120), [Quantity] DOUBLE, [OutLine] TEXT(255));
+    [Message2] MEMO, [JPer] DOUBLE, [ChangeCode] TEXT(2), [PackageStandardPrice] CURRENCY);
+CREATE TABLE Val010s ([ValCode] TEXT(120), [Zappi] TEXT(20), [ID] SHORT, [Code] TEXT(120), [Quantity] DOUBLE, [OutLine] TEXT(255),
+    [PackageStandardCode] TEXT(20));
 
 INSERT INTO Val010 (Special, Code, vName, vStand, vQuite, vUnit, Zappi) VALUES
  ('010000000001', '01000000000000001', 'アスファルト舗装工', '', '100', 'm2', '0100'),
- ('010000000002', '01000000000000002', '路盤工', '', '100', 'm2', '0100');
+ ('010000000002', '01000000000000002', '路盤工', '', '100', 'm2', '0100'),
+ ('', '01000000000000003', '舗装版切断', '', '1', 'm', '0100'),
+ ('', '01000000000000004', '区画線消去', '', '1', 'm', '0100'),
+ ('', '0100010001500001', '高木植栽', 'H1.5m', '10', '本', '0,0,0,0,0,0,0,0');
 
 CREATE TEMP TABLE t (Special TEXT, No INTEGER, Property INTEGER, Value TEXT, Condition TEXT);
 -- 010000000001 アスファルト舗装工（親）
@@ -106,3 +110,54 @@ INSERT INTO t VALUES
 INSERT INTO SpeExe (Special, [No], [Property], [Value], [Condition])
  SELECT Special, No, Property, replace(replace(Value, '~', char(1)), '|', char(9)), replace(Condition, '|', char(9)) FROM t ORDER BY Special, No;
 DROP TABLE t;
+
+-- 施工パッケージ型（ShowForm の特殊代価コード "P1" → SpecialCode 1）。列は位置でも読む: 0 SpecialCode, 1 DataOrder,
+-- 2-10 J1-J9, 11 StandardPrice, 12-26 の *PER（構成比: K 機械, R 労務, Z 材料, S 市場単価, A1-A11 その他）, 27-38 の *CODE（標準コード）。
+-- DataOrder 0 題名と単位, 1 項目名, 2 種類, 3 連動する親, 10-99 オプション（名前:値）, 101- データ行（J1-J9 の答えで選ぶ）。
+CREATE TABLE Special_Package ([SpecialCode] LONG, [DataOrder] LONG,
+    [J1] TEXT(255), [J2] TEXT(255), [J3] TEXT(255), [J4] TEXT(255), [J5] TEXT(255), [J6] TEXT(255), [J7] TEXT(255), [J8] TEXT(255), [J9] TEXT(255),
+    [StandardPrice] CURRENCY, [KPER] DOUBLE, [RPER] DOUBLE, [ZPER] DOUBLE, [SPER] DOUBLE,
+    [A1PER] DOUBLE, [A2PER] DOUBLE, [A3PER] DOUBLE, [A4PER] DOUBLE, [A5PER] DOUBLE, [A6PER] DOUBLE, [A7PER] DOUBLE, [A8PER] DOUBLE,
+    [A9PER] DOUBLE, [A10PER] DOUBLE, [A11PER] DOUBLE,
+    [SCODE] TEXT(20), [A1CODE] TEXT(20), [A2CODE] TEXT(20), [A3CODE] TEXT(20), [A4CODE] TEXT(20), [A5CODE] TEXT(20), [A6CODE] TEXT(20),
+    [A7CODE] TEXT(20), [A8CODE] TEXT(20), [A9CODE] TEXT(20), [A10CODE] TEXT(20), [A11CODE] TEXT(20));
+INSERT INTO Special_Package (SpecialCode, DataOrder, J1, J2, J3, J4, J5, J6, J7) VALUES
+ -- P1 舗装版切断: コンボ → オプション → 入力（切断厚）/ 単価グリッド（ブレード, 計上する）/ 単価グリッド 2（機械）/ ラベル / ヘルプ
+ (1, 0, '舗装版切断', '1m', NULL, NULL, NULL, NULL, NULL),
+ (1, 1, '舗装種別', '切断機械', '切断厚', 'ブレード規格', '機械規格', '標準単価', '切断厚は cm で入力します。'),
+ (1, 2, 'COMBO', 'OPTION', 'INPUT', 'CRI', 'CRI2', 'LABEL', 'HELP'),
+ (1, 3, NULL, NULL, NULL, 'J2', 'J2', 'J2', NULL),
+ (1, 10, NULL, NULL, 'UNIT:cm', 'CRILIST:0103000010', 'TARGETCODE:10002', NULL, NULL),
+ (1, 11, NULL, NULL, NULL, 'CRILIST:0103000020', 'CRIROWS:3', NULL, NULL),
+ (1, 12, NULL, NULL, NULL, 'TARGETCODE:10001', NULL, NULL, NULL),
+ (1, 13, NULL, NULL, NULL, 'CRISHOWCHECKADD', NULL, NULL, NULL),
+ (1, 14, NULL, NULL, NULL, 'CRIROWS:3', NULL, NULL, NULL),
+ -- 切断厚は標準コード 10003（労務）の単価と規格を式で作り、使用単価に足す（式は後置記法、空白区切り）
+ (1, 15, NULL, NULL, 'TARGETCODE:10003', NULL, NULL, NULL, NULL),
+ (1, 16, NULL, NULL, 'PRICEFORMULA:$PRICE $ANSWER * 10 /', NULL, NULL, NULL, NULL),
+ (1, 17, NULL, NULL, 'STANDFORMULA:切断厚 $ANSWER & cm &', NULL, NULL, NULL, NULL),
+ -- P2 区画線消去: コンボ 1 つに答え 1 つ（画面を出さずに OK）
+ (2, 0, '区画線消去', '1m', NULL, NULL, NULL, NULL, NULL),
+ (2, 1, '消去方法', NULL, NULL, NULL, NULL, NULL, NULL),
+ (2, 2, 'COMBO', NULL, NULL, NULL, NULL, NULL, NULL);
+INSERT INTO Special_Package (SpecialCode, DataOrder, J1, J2, J3, J4, J5, J6, StandardPrice, KPER, RPER, ZPER, SPER, A1PER, A2PER, SCODE, A1CODE, A2CODE) VALUES
+ (1, 101, 'アスファルト舗装', 'カッター', '10', '', '8200000020', '1,200円/m', 1200, 0.3, 0.4, 0.1, 0.1, 0.1, 0.05, '10001', '10002', '10003'),
+ (1, 102, 'アスファルト舗装', 'ワイヤーソー', '20', '-', '8200000030', '2,500円/m', 2500, 0.5, 0.3, 0, 0, 0.2, 0.05, '10001', '10002', '10003'),
+ (1, 103, 'コンクリート舗装', 'カッター', '15', '', '8200000020', '1,800円/m', 1800, 0.3, 0.3, 0.2, 0.1, 0.1, 0.05, '10001', '10002', '10003'),
+ (2, 101, 'ウォータージェット', NULL, NULL, NULL, NULL, NULL, 300, 0.5, 0.5, 0, 0, 0, 0, NULL, NULL, NULL);
+
+-- 植栽の台帳計算（ShowForm の特殊代価コード 90210 → Kind '0210'。代価表コードの 7-12 文字目 / 100 が HC（樹高）)。
+-- Col 0-49: 基本の明細行（Code, Number = 数量）。Col 50-98: 条件。HC=0 の行が見出し（Code = 条件の語, Number の 1 番目が
+-- 1 チェック / 2 コンボ（2 番目から選択肢）, Disp = 表示;単位;既定値;NUM）、Code 'S1' の見出しは施工規模（Disp の [ ] の前が題名）。
+-- HC の行が処理（Number = 値;処理;行;下限;上限;書く行。処理 22 = 行の数量に掛ける, 105 = 条件の数値を代価表コードへ,
+-- 10 = 施工規模が下限以上上限未満なら Zappi の 8 番目に値（%）を掛け、書く行に Code を足す（Disp の 2 番目が % なら数量は値 / 100））。
+CREATE TABLE PlantTable ([Kind] TEXT(4), [HC] DOUBLE, [Col] LONG, [Code] TEXT(120), [Number] TEXT(255), [Zappi] TEXT(50), [Disp] TEXT(255));
+INSERT INTO PlantTable VALUES
+ ('0210', 1.5, 0, '1405010010', '1', NULL, NULL),
+ ('0210', 1.5, 1, '8100000010', '0.5', NULL, NULL),
+ ('0210', 0, 50, '夜間作業', '1', NULL, '夜間作業'),
+ ('0210', 1.5, 50, '8100000010', '1.5;22;2', NULL, NULL),
+ ('0210', 0, 51, '運搬;km', '2;10;20;30', NULL, '運搬;km;10;NUM'),
+ ('0210', 1.5, 51, '運搬', '0;105;1', NULL, NULL),
+ ('0210', 0, 60, 'S1', '0', NULL, '施工規模[50本未満]'),
+ ('0210', 1.5, 60, '8100000010', '20;10;1;1;50;3', NULL, '施工規模[50本未満];%');

@@ -2,15 +2,17 @@ Imports DallaTec
 
 ''' <summary>
 ''' 親アプリ（積算）の役：clsSpecialB に 4 つのデータベースと UsedCri を渡して特殊代価を開き、結果を表示する。
-''' 使い方: DallaTecHost.exe 特殊代価コード [代価表コード] [自動計算条件] [/staff]
+''' 使い方: DallaTecHost.exe 特殊代価コード [代価表コード] [自動計算条件] [/staff] [/default]
+''' /default は画面を出さずに既定の履歴を作る（MakeDefaultHistory）。
 ''' </summary>
 Module Program
 
     Function Main(ByVal args() As String) As Integer
         Dim sArgs As New List(Of String)(args)
         Dim bStaff As Boolean = sArgs.Remove("/staff")
+        Dim bDefault As Boolean = sArgs.Remove("/default")
         If sArgs.Count = 0 Then
-            Console.WriteLine("使い方: DallaTecHost.exe 特殊代価コード [代価表コード] [自動計算条件] [/staff]")
+            Console.WriteLine("使い方: DallaTecHost.exe 特殊代価コード [代価表コード] [自動計算条件] [/staff] [/default]")
             Return 1
         End If
         Dim sSpeCode As String = sArgs(0)
@@ -19,6 +21,13 @@ Module Program
 
         Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
         Dim dtUsedCri As DataTable = NewUsedCriTable()
+        ' 親アプリが持つ使用単価（LpWork の UsedCri）
+        Dim dbWork As New ClassHandleDatabase
+        dbWork.ConnectionPath = IO.Path.Combine(sDir, "LpWork.mdb")
+        For Each dr As DataRow In dbWork.DataTable("SELECT * FROM UsedCri;").Rows
+            dtUsedCri.ImportRow(dr)
+        Next
+        dbWork.ConnectionClose("", True)
         Dim clsSpe As New clsSpecialB
         clsSpe.LpValPath = IO.Path.Combine(sDir, "LpVal.mdb")
         clsSpe.LpCriPath = IO.Path.Combine(sDir, "LpCri.mdb")
@@ -26,6 +35,12 @@ Module Program
         clsSpe.LpWorkPath = IO.Path.Combine(sDir, "LpWork.mdb")
         clsSpe.DataTableUsedCri = dtUsedCri
         clsSpe.StaffMode = bStaff
+
+        If bDefault Then
+            clsSpe.MakeDefaultHistory(sSpeCode, sValCode)
+            Console.WriteLine("既定の履歴を作りました: " & sSpeCode & " " & sValCode)
+            Return 0
+        End If
 
         Dim sRet As String
         Using frmHost As New Form

@@ -1,6 +1,7 @@
 ' Stand-in for the Jet OLE DB provider (Microsoft.Jet.OLEDB.4.0): the Jet SQL that the code sends, translated
 ' to SQLite. Only what the callers send: TOP n, DELETE *, True/False, & for strings, LEN, MID, LEFT, RIGHT,
-' one-argument ISNULL, MOD, UPDATE … INNER JOIN … SET, ? and @name parameters, trailing ';'.
+' one-argument ISNULL, MOD, UPDATE … INNER JOIN … SET, ? and @name parameters, trailing ';', a reserved word as a
+' qualified column (Cri.Index).
 ' String literals and bracketed names are never touched.
 Option Strict On
 
@@ -124,7 +125,9 @@ Namespace Global.System.Data.OleDb
 					While j < n AndAlso IsWordChar(s(j))
 						j += 1
 					End While
-					list.Add(New Tok(Kind.Word, s.Substring(i, j - i)))
+					' 「表.列」の列は予約語（Cri.Index）でも列名として通す（Jet と同じ）
+					Dim bQualified As Boolean = list.Count > 0 AndAlso IsSym(list(list.Count - 1), ".")
+					list.Add(If(bQualified, New Tok(Kind.Ident, "[" & s.Substring(i, j - i) & "]"), New Tok(Kind.Word, s.Substring(i, j - i))))
 				ElseIf c = "?"c Then
 					list.Add(New Tok(Kind.Param, "?"))
 				ElseIf c = "@"c AndAlso j < n AndAlso IsWordChar(s(j)) Then
