@@ -543,9 +543,11 @@ Public Class classDataPublic
 #End Region
 #Region "DB処理"
     ''' <summary>
-    ''' Brackets the name and doubles any ] inside it, so a]b becomes [a]]b].
+    ''' Brackets the name and doubles any ] inside it, so a]b becomes [a]]b]; a name given in brackets
+    ''' ("[Public]", as the callers pass it) is kept as it is.
     ''' </summary>
     Private Shared Function QuoteTableName(ByVal sTableName As String) As String
+        If Left(sTableName, 1) = "[" Then Return sTableName
         Return "[" & Replace(sTableName, "]", "]]") & "]"
     End Function
     Friend Sub LoadWorkDB(ByVal clsDb As classHandleDatabase, ByVal sTableName As String)

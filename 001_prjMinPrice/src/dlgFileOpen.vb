@@ -188,8 +188,8 @@ Friend Class dlgFileOpen
     Private Sub dlgFileOpen_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         On Error Resume Next
 
-        ' A close by the user marks the dialog cancelled.
-        If e.CloseReason = System.Windows.Forms.CloseReason.UserClosing Then mbCancel = True
+        ' A close by the user marks the dialog cancelled; a close by 開く (its dialog result is OK) does not.
+        If e.CloseReason = System.Windows.Forms.CloseReason.UserClosing AndAlso Me.DialogResult <> System.Windows.Forms.DialogResult.OK Then mbCancel = True
 
         If Err.Number <> 0 Then Err.Clear()
     End Sub

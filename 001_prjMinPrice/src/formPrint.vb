@@ -183,7 +183,9 @@ Friend Class formPrint
 
 	Private Sub tlbClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tlbClose.Click
 		On Error Resume Next
-		' Hiding keeps this instance, so it can be shown again without being rebuilt.
+		' Hiding keeps this instance, so it can be shown again without being rebuilt. The dialog result
+		' ends ShowDialog as a close does, so the main window is enabled again (Mono re-enables it only then).
+		Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.Hide()
 
 

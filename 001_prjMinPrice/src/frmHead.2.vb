@@ -71,8 +71,8 @@ Partial Friend Class frmHead
         On Error Resume Next
 
         ' gLpPath must end with a path separator, because the help file name is appended directly.
-        ' The topic id is the help string set on this form.
-        System.Windows.Forms.Help.ShowHelp(Me, gLpPath + "Help\MinPrice.chm", HelpNavigator.TopicId, hlp.GetHelpString(Me))
+        ' The topic id is the help keyword set on this form (frmHead_Load).
+        System.Windows.Forms.Help.ShowHelp(Me, gLpPath + "Help\MinPrice.chm", HelpNavigator.TopicId, hlp.GetHelpKeyword(Me))
 
         If Err.Number Then
             Err.Clear()

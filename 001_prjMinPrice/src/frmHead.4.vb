@@ -30,7 +30,7 @@ Partial Friend Class frmHead
 
         vbFileName = ZenkakuFileNameSet(vbFileName)
 		If mdlProc.GetLenB(vbFileName) > 100 Then
-			msFileName = mdlProc.CarefulLeftB(vbFileName, 100)
+			vbFileName = mdlProc.CarefulLeftB(vbFileName, 100)
 		End If
 
 		cdSave.AddExtension = True
@@ -176,6 +176,8 @@ ErrorGoto:
 
             gclsDbExp.ConnectionClose("", True)
             gclsDbExp.ConnectionPath = gLpDbPath(2) & "LpExp.mdb"
+            gclsDbCri.ConnectionClose("", True)
+            gclsDbCri.ConnectionPath = gLpDbPath(2) & "LpCri.mdb"
 
             Call SaveDBSetting(genumSettingType.USER, "制限価格DbPath2", dlgFileOpen.MdbDir, -999999999D, False)
 

@@ -295,6 +295,9 @@ Partial Friend Class frmHead
 
             lWidth = 0
 
+            ' The header sits in the frame, which the loop above resized, so it takes its new width
+            ' before its columns are scaled by it.
+            .Width = _fraMain_1.Width - SystemInformation.VerticalScrollBarWidth
             For lNowObject = 0 To .Cols.Count - 1
                 ' Scales each column by the header's growth since the last resize. For example,
                 ' previous 600 and now 900 turn a 40-wide column into 60.
@@ -302,7 +305,6 @@ Partial Friend Class frmHead
                 lWidth = lWidth + .Cols(lNowObject).WidthDisplay
             Next lNowObject
 
-            .Width = _fraMain_1.Width - SystemInformation.VerticalScrollBarWidth
             ' Relays out the three data grids from the new header widths, as if the user had
             ' resized a column.
             Call vsgHeder_AfterUserResize(_vsgHeder_1, New RowColEventArgs(0, 18))

@@ -253,7 +253,7 @@ Partial Class frmHead
 		'_vsgHeder_1
 		'
 		Me._vsgHeder_1.AllowEditing = False
-		Me._vsgHeder_1.AllowResizing = C1.Win.C1FlexGrid.AllowResizingEnum.None
+		Me._vsgHeder_1.AllowResizing = C1.Win.C1FlexGrid.AllowResizingEnum.Columns
 		Me._vsgHeder_1.AllowSorting = C1.Win.C1FlexGrid.AllowSortingEnum.None
 		Me._vsgHeder_1.BorderStyle = C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.None
 		Me._vsgHeder_1.ColumnInfo = "20,1,0,6,0,90,Columns:"

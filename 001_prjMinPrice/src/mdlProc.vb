@@ -620,10 +620,12 @@ L0:
     Public Function GetFolderNameInPath(ByVal sFilePath As String) As String
         ' 20080401
         Dim sRet As String = ""
-        If Len(sFilePath) > 0 AndAlso InStrRev(sFilePath, "\") > 0 Then
+        ' The last separator is a backslash or the system's own ("/" where a file dialog gives "/tmp/a.MLMP").
+        Dim lPos As Integer = Math.Max(InStrRev(sFilePath, "\"), InStrRev(sFilePath, IO.Path.DirectorySeparatorChar))
+        If Len(sFilePath) > 0 AndAlso lPos > 0 Then
             ' The trailing backslash is kept: "C:\a\b.txt" gives "C:\a\"; a path without a
             ' backslash gives "".
-            sRet = Left(sFilePath, InStrRev(sFilePath, "\"))
+            sRet = Left(sFilePath, lPos)
         End If
         GetFolderNameInPath = sRet
     End Function
@@ -635,10 +637,11 @@ L0:
     Public Function GetFileNameInPath(ByVal sFilePath As String) As String
         ' 20080401
         Dim sRet As String = ""
-        If Len(sFilePath) > 0 AndAlso InStrRev(sFilePath, "\") > 0 Then
+        Dim lPos As Integer = Math.Max(InStrRev(sFilePath, "\"), InStrRev(sFilePath, IO.Path.DirectorySeparatorChar))
+        If Len(sFilePath) > 0 AndAlso lPos > 0 Then
             ' "C:\a\b.txt" gives "b.txt"; a bare file name with no backslash gives "", not the
             ' name.
-            sRet = Mid(sFilePath, InStrRev(sFilePath, "\") + 1)
+            sRet = Mid(sFilePath, lPos + 1)
         End If
         GetFileNameInPath = sRet
     End Function

@@ -1730,7 +1730,7 @@ Namespace C1.Win.C1FlexGrid
 						If pos.Left <= textRect.Left + 2 AndAlso pos.Right < textRect.Right Then textRect = Rectangle.FromLTRB(pos.Right + 2, textRect.Top, textRect.Right, textRect.Bottom)
 				End Select
 			End If
-			If Not String.IsNullOrEmpty(text) Then
+			If Not String.IsNullOrEmpty(text) AndAlso textRect.Width > 0 Then
 				Using sf As New StringFormat
 					Dim ta As TextAlignEnum = style.TextAlign
 					Select Case ta
