@@ -687,6 +687,7 @@ Friend Class ClassMinPrice
 			' The rule passes when the estimate total and the calculated answer satisfy the stored
 			' operator: a total of 5,000,000 ">=" an answer of 4,800,000 passes. Only these four
 			' operators are handled.
+			bSuc = False
 			Select Case muSub(i1).sCompareFormula
 				Case ">="
 					bSuc = (muSub(i1).cCheckPrice >= muSub(i1).cCalcPrice)
@@ -1211,9 +1212,9 @@ Friend Class ClassMinPrice
 				GetHeadName2Recode = "1000"
 			Case "共通仮設費"
 				GetHeadName2Recode = "1999"
-			Case "共通仮設費積上分"
+			Case "共通仮設費積上分", "共通仮設費 (積上分)"
 				GetHeadName2Recode = "1003"
-			Case "共通仮設費率分"
+			Case "共通仮設費率分", "共通仮設費 (率計上)"
 				GetHeadName2Recode = "1001"
 			Case "ｲﾒｰｼﾞｱｯﾌﾟ経費"
 				GetHeadName2Recode = "1002"
@@ -1221,7 +1222,7 @@ Friend Class ClassMinPrice
 				GetHeadName2Recode = "2000"
 			Case "現場管理費計"
 				GetHeadName2Recode = "2999"
-			Case "現場管理費積上分"
+			Case "現場管理費積上分", "現場管理費（積上分）"
 				GetHeadName2Recode = "2003"
 			Case "現場管理費"
 				GetHeadName2Recode = "2001"
@@ -1229,7 +1230,7 @@ Friend Class ClassMinPrice
 				GetHeadName2Recode = "3000"
 			Case "一般管理費等計"
 				GetHeadName2Recode = "3999"
-			Case "一般管理費等積上分"
+			Case "一般管理費等積上分", "一般管理費等（積上分）"
 				GetHeadName2Recode = "3003"
 			Case "一般管理費等"
 				GetHeadName2Recode = "3001"

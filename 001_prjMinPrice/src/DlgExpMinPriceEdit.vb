@@ -851,7 +851,7 @@ Friend Class DlgExpMinPriceEdit
                      & vbTab & .Item(.Rows.Fixed + 2, 3), 0)
         End With
 
-        mclsMinPrice.SetData("CompareIndex", 0, cboCompareIndex.Items.Item(cboCompareIndex.SelectedIndex).ToString(), 0)
+        mclsMinPrice.SetData("TargetIndex", 0, cboCompareIndex.Items.Item(cboCompareIndex.SelectedIndex).ToString(), 0)
         mclsMinPrice.SetData("CompareFormula", 0, cboCompareFormula.Items.Item(cboCompareFormula.SelectedIndex).ToString(), 0)
         mclsMinPrice.SetData("CompareAnswer", 0, cboCompareAnswer.Items.Item(cboCompareAnswer.SelectedIndex).ToString(), 0)
 

@@ -114,7 +114,8 @@ Partial Friend Class dlgTumiage
     ''' </summary>
     Private Sub dlgTumiage_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        If e.CloseReason = CloseReason.UserClosing Then
+        ' Mono reports a close by OK (its dialog result set) as UserClosing too; that one is no cancel.
+        If e.CloseReason = CloseReason.UserClosing AndAlso Me.DialogResult <> DialogResult.OK Then
             mbCancel = True
         End If
 

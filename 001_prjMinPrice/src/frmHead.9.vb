@@ -335,14 +335,13 @@ ErrorHandler:
 
                     'Excelの改行ままコピペによるゴミの抜取り
                     sClip = My.Computer.Clipboard.GetText
-                    ' Text is kept only up to the first tab. For "12<tab>34" the length is 5 and
-                    ' the tab is at 3, so Left(…, 2) gives "12". With no tab, InStr returns 0 and
-                    ' the whole text is kept.
-                    sClip = VB.Left(sClip, Len(sClip) - InStr(1, sClip, vbTab))
+                    ' Only the first cell is kept: the text up to the first tab or line break.
+                    sClip = Split(Replace(Replace(sClip, vbCr, vbTab), vbLf, vbTab), vbTab)(0)
 
-                    ' Editing starts only when something is left after trimming.
+                    ' Editing starts, with the pasted text, only when something is left after trimming.
                     If Len(sClip) > 0 Then
                         .StartEditing()
+                        .Editor.Text = sClip
                     End If
                 ElseIf e.KeyCode = System.Windows.Forms.Keys.X And e.Modifiers = System.Windows.Forms.Keys.Control Then     '（小）X,Ctrl
                     My.Computer.Clipboard.Clear()
