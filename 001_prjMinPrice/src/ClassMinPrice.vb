@@ -163,8 +163,9 @@ Friend Class ClassMinPrice
 		
 		'Ｉ行目が存在するかのチェック
 		lSubMax = CType(gclsDbExp.ExecuteScalarNum("SELECT MAX(Mdl) FROM MinPrice WHERE Big=" & mlBigIndex), Integer)
-		' With no item rows, the previously loaded items are kept.
-		If lSubMax < 1 Then Exit Sub
+		' A set with no item rows (a new one) loads with no items, not with those of the set loaded before.
+		If lSubMax < 0 Then lSubMax = 0
+		msMainName = ""
 		
 		' Sized from MAX(Mdl), so gaps in Mdl leave empty items.
 		ReDim muSub(lSubMax - 1)

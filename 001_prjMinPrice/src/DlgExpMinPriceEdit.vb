@@ -141,6 +141,7 @@ Friend Class DlgExpMinPriceEdit
 		On Error Resume Next
 
 		Call SaveDB()
+		mbEdited = False ' 保存済み（閉じるときに確認しない）
 		' DialogResult becomes OK after SaveDB returns. Errors inside SaveDB do not stop it,
 		' because of On Error Resume Next.
 		Me.DialogResult = System.Windows.Forms.DialogResult.OK
@@ -160,6 +161,7 @@ Friend Class DlgExpMinPriceEdit
 			lRet = MsgBoxResult.Yes
 		End If
 		If lRet = MsgBoxResult.Yes Then
+			mbEdited = False ' 破棄を確認済み（閉じるときに再度確認しない）
 			Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		End If
 		If Err.Number Then Err.Clear()
@@ -455,6 +457,7 @@ Friend Class DlgExpMinPriceEdit
 			If .Editor Is Nothing Then
                 .StartEditing()
                 .Editor.Text = .Editor.Text & lb.Text
+                CType(.Editor, TextBox).SelectionStart = .Editor.Text.Length 'カーソルを文字列の末尾へ
             Else
                 With CType(.Editor, TextBox)
                     lPos = .SelectionStart '挿入前のカーソルの位置を取得

@@ -1187,6 +1187,18 @@ Namespace C1.Win.C1FlexGrid
 			End Set
 		End Property
 
+		''' <summary>The text of the cursor cell ("" with no cursor); setting it sets that cell's data.</summary>
+		Public Overrides Property Text As String
+			Get
+				If mRows Is Nothing OrElse mRow < 0 OrElse mCol < 0 OrElse mRow >= mRows.Count OrElse mCol >= mCols.Count Then Return ""
+				Return CellText(mRow, mCol)
+			End Get
+			Set(ByVal value As String)
+				If mRows Is Nothing OrElse mRow < 0 OrElse mCol < 0 OrElse mRow >= mRows.Count OrElse mCol >= mCols.Count Then Return
+				SetData(mRow, mCol, value)
+			End Set
+		End Property
+
 		Public Property RowSel As Integer
 			Get
 				Return mRowSel
