@@ -400,4 +400,10 @@ Partial Friend Class frmHead
 
     End Sub
 
+    ' Under Mono the raise above, made while the form loads, does not reach the shown window; it is made again once shown.
+    Private Sub frmHead_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        _vsgHeder_1.SendToBack()
+        _vsgHeder_1.BringToFront()
+    End Sub
+
 End Class

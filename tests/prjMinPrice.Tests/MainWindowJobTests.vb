@@ -293,12 +293,14 @@ Public Class MainWindowJobTests
 								   Dim h As C1.Win.C1FlexGrid.C1FlexGrid = frm._vsgHeder_1
 								   Dim state As Func(Of String) = Function() String.Join(",", h.Cols(5).Width, frm._GridHead_0.Cols(8).Width, frm._GridHead_1.Left, frm._GridHead_2.Left)
 								   before = state()
-								   ' 名称's right edge dragged 40 to the right with the left button.
+								   ' 名称's right edge dragged 40 to the right with the real mouse, so that the window on top there takes it.
 								   Dim x As Integer = Enumerable.Range(0, 6).Where(Function(c) h.Cols(c).Visible).Sum(Function(c) h.Cols(c).WidthDisplay)
-								   MainWindow.Post(h, &H201, 1, (5 << 16) Or x)
-								   MainWindow.Post(h, &H200, 1, (5 << 16) Or (x + 40))
-								   MainWindow.Post(h, &H202, 0, (5 << 16) Or (x + 40))
-								   Application.DoEvents()
+								   Dim at As Point = h.PointToScreen(New Point(x, 5))
+								   Process.Start("xdotool", String.Format("mousemove {0} {1} mousedown 1 mousemove {2} {1} mouseup 1", at.X, at.Y, at.X + 40)).WaitForExit()
+								   Dim until As Date = Now.AddSeconds(1)
+								   Do While Now < until
+									   Application.DoEvents()
+								   Loop
 								   after = state()
 							   End Sub, Function(f) Estimate(f) OrElse MainWindow.Press(f, "Yes"))
 
