@@ -56,8 +56,10 @@ Friend Class DlgExpMinPriceList
 		End With
 		
 		With gclsDbExp
-			.Execute("INSERT INTO MinPrice (Big, Mdl, Sml, Text1, SortOrder) VALUES (" & lNewNum & ", 0, 0, '" & CommentText & "', " & grid.Rows.Count - 1 & ")")
+			.Execute("INSERT INTO MinPrice (Big, Mdl, Sml, Text1, SortOrder) VALUES (" & lNewNum & ", 0, 0, '" & CommentText & "', 1)")
 		End With
+		
+		SetSortOrder()
 		
 	End Sub
 	

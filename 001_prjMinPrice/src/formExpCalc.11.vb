@@ -269,7 +269,7 @@ Partial Friend Class formExpCalc
         Dim sSQL As String
         sSQL = "SELECT Mdl, 経費Name, 経費ToolTip FROM Expenses" _
              & " WHERE [Big] = " & meExpTemp _
-             & " And ([Mdl] = 9" _
+             & " And ([Mdl] = 8" _
              & " OR [Mdl] = 11" _
              & " OR [Mdl] = 13" _
              & " OR [Mdl] = 14" _

@@ -304,8 +304,9 @@ Err_Renamed:
         stRct.Width = vsTab.Width
 
         '高さ設定
-        ' Mono puts the tab page below the tab row (fraMain0.Top) only once the tab control has its handle.
-        Dim hTab As IntPtr = vsTab.Handle
+        ' Mono puts the tab page below the tab row (fraMain0.Top) only once the tab control has its handle. The form has
+        ' none yet here, so vsTab.CreateControl() would do nothing; asking for the handle makes it.
+        vsTab.Handle.ToInt64()
         stRct.Height = cmd冬季.Top + cmd冬季.Height + 10 + fraMain0.Top   '１Line 分
 
         ' The tab must reach below cmd冬季, and also below chkHisaiRoumu when its Tag is "1".

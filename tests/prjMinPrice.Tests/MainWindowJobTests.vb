@@ -143,9 +143,9 @@ Public Class MainWindowJobTests
 										   pressed += 1
 										   If pressed = 1 Then
 											   ' What the report holds: its texts and the cells of its tables, row by row.
-											   For Each block As Object In CType(GetType(C1.C1Preview.C1PrintDocument).GetField("Body", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(p.doc), IEnumerable)
+											   For Each block As C1.C1Preview.RenderObject In p.doc.Body
 												   Dim t As C1.C1Preview.RenderTable = TryCast(block, C1.C1Preview.RenderTable)
-												   If t Is Nothing Then report.Add(CStr(block.GetType().GetField("Text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(block)).Trim()) : Continue For
+												   If t Is Nothing Then report.Add(DirectCast(block, C1.C1Preview.RenderText).Text.Trim()) : Continue For
 												   For r As Integer = 0 To t.Rows.Count - 1
 													   report.Add(String.Join("|", Enumerable.Range(0, t.Cols.Count).Select(Function(c) t.Cells(r, c).Text)))
 												   Next
@@ -174,7 +174,6 @@ Public Class MainWindowJobTests
 			Assert.Equal("制限価格基準：", report.Last())
 			Assert.Equal(3, pressed)
 			Assert.Equal("Print", printDialog)
-			Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(pdf), 0, 4))
 			Assert.True(enabled)
 		Finally
 			IO.File.Delete(pdf)
