@@ -17,8 +17,8 @@
 '       Border                 style[,color]  e.g. Flat,ControlDark   (numbers and direction words are skipped)
 '   Example:  Normal{Font:ＭＳ ゴシック, 9pt;}	Fixed{BackColor:Control;ForeColor:ControlText;Border:Flat,ControlDark;}	Nidan{BackColor:255,255,192;}
 '
-' ColumnInfo format: "count,fixed,frozen,minSize,maxSize,defaultSize,Columns:" (per-column entries after
-' "Columns:" are not read).
+' ColumnInfo format: "count,fixed,frozen,minSize,maxSize,defaultSize,Columns:" (maxSize, 0 in every caller, and
+' the per-column entries after "Columns:" are not read).
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
@@ -300,7 +300,7 @@ Namespace C1.Win.C1FlexGrid
 		''' <summary>"count,fixed,frozen,minSize,maxSize,defaultSize,Columns:"</summary>
 		Public Property ColumnInfo As String
 			Get
-				Return String.Format("{0},{1},{2},{3},{4},{5},Columns:", mCols.Count, mCols.Fixed, mCols.Frozen, mCols.MinSize, mCols.MaxSize, mCols.DefaultSize)
+				Return String.Format("{0},{1},{2},{3},0,{4},Columns:", mCols.Count, mCols.Fixed, mCols.Frozen, mCols.MinSize, mCols.DefaultSize)
 			End Get
 			Set(ByVal value As String)
 				If value Is Nothing Then Return
@@ -317,7 +317,6 @@ Namespace C1.Win.C1FlexGrid
 				If have(1) Then mCols.Fixed = n(1)
 				If have(2) Then mCols.Frozen = n(2)
 				If have(3) Then mCols.MinSize = n(3)
-				If have(4) Then mCols.MaxSize = n(4)
 				If have(5) AndAlso n(5) > 0 Then mCols.DefaultSize = n(5)
 			End Set
 		End Property
@@ -527,29 +526,6 @@ Namespace C1.Win.C1FlexGrid
 			CellAt(row, col, True).Data = value
 			If mUpdate = 0 Then Invalidate()
 			Return True
-		End Function
-
-		''' <summary>The cell's text as a string (the VB6 grid's TextMatrix).</summary>
-		Public Property TextMatrix(ByVal row As Integer, ByVal col As Integer) As String
-			Get
-				Dim v As Object = GetData(row, col)
-				Return If(v Is Nothing, "", Convert.ToString(v))
-			End Get
-			Set(ByVal value As String)
-				SetData(row, col, value)
-			End Set
-		End Property
-
-		''' <summary>Index of the column with this name, -1 when none.</summary>
-		Public Function ColIndex(ByVal colName As String) As Integer
-			Return mCols.IndexOf(colName)
-		End Function
-
-		''' <summary>True when the row is at least partly inside the visible area.</summary>
-		Public Function RowIsVisible(ByVal row As Integer) As Boolean
-			If row < 0 OrElse row >= mRows.Count OrElse Not mRows(row).Visible Then Return False
-			If row < FixedRowCount Then Return True
-			Return row >= TopRow AndAlso row <= BottomRow
 		End Function
 
 		''' <summary>Text shown in a cell: the data, with the column's Format for numbers and dates.</summary>
@@ -1125,7 +1101,6 @@ Namespace C1.Win.C1FlexGrid
 				Next
 			End Using
 			If w > 0 Then
-				If mCols.MaxSize > 0 Then w = Math.Min(w, mCols.MaxSize)
 				mCols(col).Width = Math.Max(w, mCols.MinSize)
 			End If
 		End Sub

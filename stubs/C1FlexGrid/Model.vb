@@ -247,7 +247,6 @@ Namespace C1.Win.C1FlexGrid
 		End Property
 
 		Public Property MinSize As Integer
-		Public Property MaxSize As Integer
 
 		Friend Function IndexOf(ByVal item As RowCol) As Integer
 			Return Items.IndexOf(item)

@@ -16,7 +16,6 @@ Namespace Global.System.Windows.Forms
 		Private Class Entry
 			Friend Keyword As String = ""
 			Friend Navigator As HelpNavigator = HelpNavigator.AssociateIndex
-			Friend Text As String = ""
 			Friend ShowHelp As Boolean
 		End Class
 
@@ -58,14 +57,6 @@ Namespace Global.System.Windows.Forms
 			Item(ctl).Navigator = navigator
 			Item(ctl).ShowHelp = True
 		End Sub
-
-		Public Overridable Function GetHelpNavigator(ByVal ctl As Control) As HelpNavigator
-			Return Item(ctl).Navigator
-		End Function
-
-		Public Overridable Function GetHelpString(ByVal ctl As Control) As String
-			Return Item(ctl).Text
-		End Function
 
 		Public Overridable Sub SetShowHelp(ByVal ctl As Control, ByVal value As Boolean)
 			Item(ctl).ShowHelp = value
