@@ -3,7 +3,7 @@
 ' columns keep the widths set (columns without a width share what is left) and, when they add up to more than the width,
 ' are narrowed in proportion; a row is as high as its tallest cell unless its Height is set; a block or row that does not
 ' fit on what is left of a page goes to the next page (a row taller than a whole page runs past the bottom margin).
-' Saving writes a PDF whose pages are pictures of the preview pages (150 dpi, JPEG): not searchable text.
+' Saving hands the pictures of the preview pages (150 dpi, JPEG) to PdfPig, one PDF page each: not searchable text.
 Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.IO
@@ -239,53 +239,19 @@ Namespace C1.C1Preview
 			Return bmp
 		End Function
 
-		' A PDF with one page per document page, each a JPEG picture of it at 150 dpi.
+		' A PDF with one page per document page, each a JPEG picture of it at 150 dpi, built by PdfPig.
 		Friend Sub SavePdf(ByVal path As String)
 			Const Dpi As Single = 150
-			Dim count As Integer = PageCount()
-			Using fs As New FileStream(path, FileMode.Create)
-				Dim offsets As New List(Of Long)
-				Dim write As Action(Of String) = Sub(s As String)
-													 Dim b As Byte() = System.Text.Encoding.ASCII.GetBytes(s)
-													 fs.Write(b, 0, b.Length)
-												 End Sub
-				Dim startObj As Action(Of Integer) = Sub(n As Integer)
-														 offsets.Add(fs.Position)
-														 write(n & " 0 obj" & vbLf)
-													 End Sub
-				write("%PDF-1.4" & vbLf)
-				startObj(1)
-				write("<< /Type /Catalog /Pages 2 0 R >>" & vbLf & "endobj" & vbLf)
-				startObj(2)
-				Dim kids As String = String.Join(" ", Enumerable.Range(0, count).Select(Function(i) (3 + 3 * i) & " 0 R"))
-				write("<< /Type /Pages /Kids [" & kids & "] /Count " & count & " >>" & vbLf & "endobj" & vbLf)
-				Dim pw As String = (PageSize.Width * 72).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
-				Dim ph As String = (PageSize.Height * 72).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
-				For i As Integer = 0 To count - 1
-					Dim jpeg As Byte()
-					Dim iw, ih As Integer
+			Dim pw As Double = PageSize.Width * 72
+			Dim ph As Double = PageSize.Height * 72
+			Using builder As New UglyToad.PdfPig.Writer.PdfDocumentBuilder()
+				For i As Integer = 0 To PageCount() - 1
 					Using bmp As Bitmap = PageImage(i, Dpi), ms As New MemoryStream()
 						bmp.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-						jpeg = ms.ToArray()
-						iw = bmp.Width
-						ih = bmp.Height
+						builder.AddPage(pw, ph).AddJpeg(ms.ToArray(), New UglyToad.PdfPig.Core.PdfRectangle(0, 0, pw, ph))
 					End Using
-					Dim content As String = "q " & pw & " 0 0 " & ph & " 0 0 cm /Im0 Do Q"
-					startObj(3 + 3 * i)
-					write("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 " & pw & " " & ph & "] /Resources << /XObject << /Im0 " & (5 + 3 * i) & " 0 R >> >> /Contents " & (4 + 3 * i) & " 0 R >>" & vbLf & "endobj" & vbLf)
-					startObj(4 + 3 * i)
-					write("<< /Length " & content.Length & " >>" & vbLf & "stream" & vbLf & content & vbLf & "endstream" & vbLf & "endobj" & vbLf)
-					startObj(5 + 3 * i)
-					write("<< /Type /XObject /Subtype /Image /Width " & iw & " /Height " & ih & " /ColorSpace /DeviceRGB /BitsPerComponent 8 /Filter /DCTDecode /Length " & jpeg.Length & " >>" & vbLf & "stream" & vbLf)
-					fs.Write(jpeg, 0, jpeg.Length)
-					write(vbLf & "endstream" & vbLf & "endobj" & vbLf)
 				Next
-				Dim xref As Long = fs.Position
-				write("xref" & vbLf & "0 " & (offsets.Count + 1) & vbLf & "0000000000 65535 f " & vbLf)
-				For Each o As Long In offsets
-					write(o.ToString("0000000000") & " 00000 n " & vbLf)
-				Next
-				write("trailer" & vbLf & "<< /Size " & (offsets.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
+				File.WriteAllBytes(path, builder.Build())
 			End Using
 		End Sub
 	End Class
