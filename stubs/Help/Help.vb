@@ -1,8 +1,9 @@
 ' Stand-in for System.Windows.Forms.HelpProvider and Help.ShowHelp, linked as source into 001 and into 002, which sees
-' 001's Friend types (a type in source shadows System.Windows.Forms' and 001's). Mono sends no WM_HELP on F1, its
-' HelpProvider shows only a help string's tooltip, and its Help.ShowHelp with a HelpNavigator does nothing; Mono opens
-' a CHM only through Help.ShowHelp(control, file, topic), which runs the viewer named by MONO_HELP_VIEWER (else chmsee)
-' with "file::/topic".
+' 001's Friend types (a type in source shadows System.Windows.Forms' and 001's). Mono raises F1's help request on the
+' focused control alone and does not pass it up to the parents and the form, its HelpProvider shows only a help
+' string's tooltip, and its Help.ShowHelp with a HelpNavigator does nothing; Mono opens
+' a CHM only through Help.ShowHelp(control, file[, topic]), which runs the viewer named by MONO_HELP_VIEWER (else
+' chmsee) with "file" or "file::/topic".
 ' As .NET's HelpProvider answers F1, this one takes F1 for the focused control or its nearest parent whose help it holds
 ' and calls Help.ShowHelp(control, HelpNamespace, navigator, keyword); Help.ShowHelp hands the file and the topic (the
 ' keyword, a TopicId's number) to Mono's Help.ShowHelp(control, file, topic).
