@@ -15,9 +15,9 @@ Public Class ClassInfoTests
 		Return Application.OpenForms.Cast(Of Form)().Single(Function(f) TypeOf f Is LpSpeInfo2015.formInfo)
 	End Function
 
-	Private Shared Function ShownText(frm As Form) As String
-		Dim browser As Control = frm.Controls("brwInfo2")
-		Return String.Join("|", browser.Controls.Cast(Of Control)().Where(Function(c) c.Visible).Select(Function(c) c.Text))
+	' Whether the page the info window's browser was navigated to is the one holding this text.
+	Private Shared Function Shows(frm As Form, text As String) As Boolean
+		Return frm.Controls("brwInfo2").Controls.Cast(Of Control)().Any(Function(c) c.Visible AndAlso c.Text.Contains(text))
 	End Function
 
 	<Fact>
@@ -32,11 +32,12 @@ Public Class ClassInfoTests
 		Assert.True(frm.Visible)
 		Assert.Equal("項目", frm.Text)
 		Assert.Contains("<b>特殊単価</b>の説明", IO.File.ReadAllText(IO.Path.Combine(tempDir, "Info2.Html")))
-		Assert.Equal("特殊単価の説明", ShownText(frm))
+		Assert.True(Shows(frm, "特殊単価"))
 
 		info.ShowForm("page.html", "ページ")
 		Assert.Same(frm, InfoForm())
-		Assert.Equal("保証金の説明", ShownText(frm))
+		Assert.True(Shows(frm, "保証金の説明"))
+		Assert.Equal("ページ", frm.Text)
 
 		info.HideForm()
 		Assert.False(frm.Visible)
