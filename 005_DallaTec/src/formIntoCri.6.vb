@@ -23,7 +23,7 @@ Partial Friend Class formIntoCri
 
         ' Codes of four characters or fewer have no part below the major category, so nothing is
         ' selected.
-        If mdlSpeProc.ThatsNull(sCode).Length <= 4 Then Exit Sub    '   歩掛や、材料までコードがない場合
+        If mdlProc.ThatsNull(sCode).Length <= 4 Then Exit Sub    '   歩掛や、材料までコードがない場合
         ' This stays True if no major category matches, because the early exit below skips the
         ' reset.
         mbLoadingNotShowCri = True
@@ -34,7 +34,7 @@ Partial Friend Class formIntoCri
             For i = .Rows.Fixed To .Rows.Count - 1
                 ' Only the first four characters of the code are compared with the hidden ID
                 ' column. For example, "013-12320040021-5621-1" is matched on "013-".
-                If mdlSpeProc.ThatsNull(.Item(i, 0)) = sCode.Substring(0, 4) Then
+                If mdlProc.ThatsNull(.Item(i, 0)) = sCode.Substring(0, 4) Then
                     ' Going through row 0 first makes the assignment a real change even when i is
                     ' already the current row.
                     .Row = 0
@@ -65,11 +65,11 @@ Partial Friend Class formIntoCri
             ' Single quotes are doubled so the code stays inside the SQL string literal.
             sName = mdlSpe.gclsDbCri.ExecuteScalarString("SELECT cName FROM Woody WHERE Code='" & sCode.Replace("'", "''") & "';")
             ' An empty or null name leaves the middle category selection as it was.
-            If mdlSpeProc.ThatsNull(sName).Length > 0 Then
+            If mdlProc.ThatsNull(sName).Length > 0 Then
                 For j = .Rows.Fixed To .Rows.Count - 1
                     ' The middle category is matched on its display name in column 1, not on the
                     ' hidden ID.
-                    If mdlSpeProc.ThatsNull(.Item(j, 1)) = sName Then
+                    If mdlProc.ThatsNull(.Item(j, 1)) = sName Then
                         .Row = 0
                         .Row = j
                         If j >= .BottomRow And j <= .TopRow Then

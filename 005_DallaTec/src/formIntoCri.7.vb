@@ -19,7 +19,7 @@ Partial Friend Class formIntoCri
 
         ' The grid columns are looked up by name below ("UNIT", "PRICE", "NAME", "STAND"). While
         ' column 0 has no name the grids are not set up yet, so Load runs first.
-        If mdlSpeProc.ThatsNull(gridCriList.Cols.Item(0).Name).Length = 0 Then
+        If mdlProc.ThatsNull(gridCriList.Cols.Item(0).Name).Length = 0 Then
             Call formIntoCri_Load(Me, New System.EventArgs())
         End If
 

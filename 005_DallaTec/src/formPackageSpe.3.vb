@@ -111,13 +111,13 @@ Partial Public Class formPackageSpe
                         For ixItem = 0 To dtSpe.Rows.Count - 1
                             ' Only rows with DataOrder above 100 are choice rows; a null DataOrder
                             ' counts as 0 and is skipped.
-                            If (mdlSpeProc.ThatsNullNum(dtSpe.Rows(ixItem).Item("DataOrder"), 0) > 100) Then
+                            If (mdlProc.ThatsNullNum(dtSpe.Rows(ixItem).Item("DataOrder"), 0) > 100) Then
                                 ' Slot n is compared with column J(n+1), so slot 0 matches J1.
                                 ' Columns after the sender's are not checked.
                                 For n = 0 To nSenderIdx
                                     If sCurrItem(n).Length > 0 _
                                             Then
-                                        If mdlSpeProc.ThatsNull(dtSpe.Rows(ixItem).Item("J" & n + 1)) <> sCurrItem(n) Then
+                                        If mdlProc.ThatsNull(dtSpe.Rows(ixItem).Item("J" & n + 1)) <> sCurrItem(n) Then
                                             Exit For
                                         End If
                                     End If
@@ -126,8 +126,8 @@ Partial Public Class formPackageSpe
                                 ' every non-empty slot matched this row.
                                 If n > nSenderIdx Then
                                     'compare current group item with last added group item
-                                    If sGroupItemKey <> mdlSpeProc.ThatsNull(dtSpe.Rows(ixItem).Item("J" & j + 1)) Then
-                                        sGroupItemKey = mdlSpeProc.ThatsNull(dtSpe.Rows(ixItem).Item("J" & j + 1))
+                                    If sGroupItemKey <> mdlProc.ThatsNull(dtSpe.Rows(ixItem).Item("J" & j + 1)) Then
+                                        sGroupItemKey = mdlProc.ThatsNull(dtSpe.Rows(ixItem).Item("J" & j + 1))
                                         Select Case .eKind
                                             Case menumObjectKind.eComboBox
                                                 ' Combo boxes also check every existing item, so

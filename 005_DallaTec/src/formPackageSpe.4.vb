@@ -128,7 +128,7 @@ Partial Public Class formPackageSpe
                 ' Once the first field plus the next piece would reach 128 by GetLenB, bFirst
                 ' stays False. From then on every later piece goes to the second field, even a
                 ' short one.
-                If mdlSpeProc.GetLenB(sStand & sText) >= 128 Then bFirst = False
+                If mdlProc.GetLenB(sStand & sText) >= 128 Then bFirst = False
                 If bFirst Then
                     sStand = sStand & sText
                 Else

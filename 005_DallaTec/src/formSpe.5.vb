@@ -55,7 +55,7 @@ Partial Friend Class formSpe
                         For iIdx = 0 To .Items.Count - 1
                             ' This compares against the ItemData of the classComboBoxItem added by
                             ' eItem. If nothing matches, the selection is unchanged.
-                            If .Items(iIdx).ItemData = mdlSpeProc.ThatsNullNum(vValue, 0) Then
+                            If .Items(iIdx).ItemData = mdlProc.ThatsNullNum(vValue, 0) Then
                                 .SelectedIndex = iIdx
                                 Exit For
                             End If
@@ -191,7 +191,7 @@ Partial Friend Class formSpe
                     If obj.Rows.Count > 1 Then
                         For i As Integer = 1 To obj.Rows.Count - 1
 
-                            obj.item(i, 0) = mdlSpeProc.ThatsNullNum(mdlSpe.genumGridCriEditable.eTrue, 0).ToString
+                            obj.item(i, 0) = mdlProc.ThatsNullNum(mdlSpe.genumGridCriEditable.eTrue, 0).ToString
 
                         Next i
                     End If
@@ -264,7 +264,7 @@ Partial Friend Class formSpe
                     ' Bit 4 of setting 24 decides whether every added row carries the editable
                     ' marker in column 0.
                     If (mdlSpeProc.ThatsNullInt(Me.mcCtr(nCtrNo, 24).TrueValue, 0) And 4) Then
-                        sEditable = mdlSpeProc.ThatsNullNum(mdlSpe.genumGridCriEditable.eTrue, 0).ToString
+                        sEditable = mdlProc.ThatsNullNum(mdlSpe.genumGridCriEditable.eTrue, 0).ToString
                     Else
                         sEditable = ""
                     End If

@@ -1,35 +1,14 @@
 Imports System.IO
-Imports System.Text
-Imports System.Xml
-Imports C1.Win.C1FlexGrid
 
 ''' <summary>
-''' 005 の各フォームが呼ぶ共通ヘルパー（mdlSpeProc.xxx としても呼ばれる）。
-''' ThatsNull/ThatsNullNum/ThatsNullInt/GetLenB/GetShortP/GetXmlSettingStr は 001 mdlProc と同じ動き。
+''' 005 の各フォームが呼ぶ共通ヘルパー（mdlSpeProc.xxx としても呼ばれる）のうち、参照先 001 の mdlProc・mdlGridConvert に無いもの。
+''' ThatsNullInt（既定値を取る）と GetLocalSettingFilePath（親アプリのフォルダを見る）は 001 の同名のものと動きが違うので、ここに置く。
 ''' </summary>
 Module mdlSpeProc
-
-    Private Const ROOT_SECTION As String = "Root"
 
     '---------------------------------------------------------------------------------------
     '   NULL・型変換
     '---------------------------------------------------------------------------------------
-    Public Function ThatsNull(ByVal vValue As Object) As String
-        If vValue Is Nothing OrElse IsDBNull(vValue) Then Return ""
-        Return vValue.ToString()
-    End Function
-
-    Public Function ThatsNullNum(ByVal vValue As Object, Optional ByVal cInitValue As Decimal = 0) As Decimal
-        Try
-            If vValue Is Nothing OrElse IsDBNull(vValue) OrElse Not IsNumeric(vValue) Then Return cInitValue
-            If vValue.ToString().Length > 28 Then Return CDec(vValue.ToString().Substring(0, 28))
-            Return CDec(vValue)
-        Catch
-            Err.Clear()
-            Return cInitValue
-        End Try
-    End Function
-
     ''' <summary>VB6 の Currency と同じく小数 4 桁の数値。</summary>
     Public Function ThatsNullCur(ByVal vValue As Object, Optional ByVal cInitValue As Decimal = 0) As Decimal
         Return Math.Round(ThatsNullNum(vValue, cInitValue), 4)
@@ -81,10 +60,6 @@ Module mdlSpeProc
     '---------------------------------------------------------------------------------------
     '   文字列
     '---------------------------------------------------------------------------------------
-    Public Function GetLenB(ByRef sValue As String) As Integer
-        Return Encoding.GetEncoding("Shift_JIS").GetByteCount(ThatsNull(sValue))
-    End Function
-
     ''' <summary>文字列中の数字だけを数値にする（"2UP" → 2、"ARGV12" → 12）。</summary>
     Public Function GetInNum(ByVal vValue As Object) As Integer
         Dim sNum As String = ""
@@ -192,21 +167,6 @@ Module mdlSpeProc
         Return Left(ThatsNull(sPath), nPos)
     End Function
 
-    Public Function GetXmlSettingStr(ByVal sFileFullName As String, ByVal sSection As String, ByVal sKey As String) As String
-        GetXmlSettingStr = ""
-        Try
-            If File.Exists(sFileFullName) Then
-                Dim oDocument As New XmlDocument
-                oDocument.XmlResolver = Nothing
-                oDocument.Load(sFileFullName)
-                Dim oNode As XmlNode = oDocument.SelectSingleNode(ROOT_SECTION & "/" & sSection & "/" & sKey)
-                If oNode IsNot Nothing Then GetXmlSettingStr = oNode.InnerText
-            End If
-        Catch
-            Err.Clear()
-        End Try
-    End Function
-
     ''' <summary>親アプリのフォルダの LandSetting.xml。無ければ ""（bShowErrMessage ならメッセージ）。</summary>
     Public Function GetLocalSettingFilePath(Optional ByVal bShowErrMessage As Boolean = True) As String
         Dim sSettingFileName As String = My.Application.Info.DirectoryPath
@@ -258,16 +218,6 @@ Module mdlSpeProc
         Return nCnt
     End Function
 
-    Friend Function GetShortP() As String 'Short名
-        Dim ctlSTR As String
-        ctlSTR = "abcde"
-        GetShortP = "L"
-        GetShortP = GetShortP & "p"
-        GetShortP = GetShortP & "B"
-        GetShortP = GetShortP & "o"
-        GetShortP = GetShortP & "n"
-    End Function
-
     '---------------------------------------------------------------------------------------
     '   コントロール
     '---------------------------------------------------------------------------------------
@@ -306,41 +256,6 @@ Module mdlSpeProc
     Public Sub ToZeroIjou(ByRef n1 As Integer, ByRef n2 As Integer)
         ToZeroIjou(n1)
         ToZeroIjou(n2)
-    End Sub
-
-    '---------------------------------------------------------------------------------------
-    '   グリッド（r2,c2 が 0 なら単セル）
-    '---------------------------------------------------------------------------------------
-    Public Sub SetGridForeColorOLE(ByRef grid As C1FlexGrid, ByVal r1 As Integer, ByVal c1 As Integer, ByVal r2 As Integer, ByVal c2 As Integer, ByVal oleColor As Integer)
-        SetGridForeColor(grid, r1, c1, r2, c2, ColorTranslator.FromOle(oleColor))
-    End Sub
-
-    Public Sub SetGridForeColor(ByRef grid As C1FlexGrid, ByVal r1 As Integer, ByVal c1 As Integer, ByVal r2 As Integer, ByVal c2 As Integer, ByVal systemColor As Color)
-        SetGridCellStyle(grid, r1, c1, r2, c2, "FC:" & ColorTranslator.ToOle(systemColor), systemColor, True)
-    End Sub
-
-    Public Sub SetGridBackColorOLE(ByRef grid As C1FlexGrid, ByVal r1 As Integer, ByVal c1 As Integer, ByVal r2 As Integer, ByVal c2 As Integer, ByVal oleColor As Integer)
-        SetGridCellStyle(grid, r1, c1, r2, c2, "BC:" & oleColor, ColorTranslator.FromOle(oleColor), False)
-    End Sub
-
-    ''' <summary>色ごとに名前を付けたスタイルを作り（共有）、範囲のセルに割り当てる。</summary>
-    Private Sub SetGridCellStyle(ByVal grid As C1FlexGrid, ByVal r1 As Integer, ByVal c1 As Integer, ByVal r2 As Integer, ByVal c2 As Integer, ByVal sName As String, ByVal color As Color, ByVal bFore As Boolean)
-        If r2 = 0 Then r2 = r1
-        If c2 = 0 Then c2 = c1
-        Dim cs As CellStyle = grid.Styles(sName)
-        If cs Is Nothing Then
-            cs = grid.Styles.Add(sName)
-            If bFore Then cs.ForeColor = color Else cs.BackColor = color
-        End If
-        Dim rg As CellRange = grid.GetCellRange(Math.Min(r1, r2), Math.Min(c1, c2), Math.Max(r1, r2), Math.Max(c1, c2))
-        rg.Style = cs
-    End Sub
-
-    Public Sub SetGridAllColTextAlignFixed(ByVal colCollection As ColumnCollection, ByVal e As TextAlignEnum)
-        If colCollection Is Nothing Then Exit Sub
-        For i As Integer = 0 To colCollection.Count - 1
-            colCollection(i).TextAlignFixed = e
-        Next
     End Sub
 
 End Module
