@@ -1,3 +1,4 @@
+Imports System.Data.OleDb
 Imports System.IO
 
 ''' <summary>
@@ -193,9 +194,15 @@ Module mdlSpeProc
             If dtr.Length = 0 Then Return nInitValue
             Return ThatsNullInt(dtr(0)("NumValue"), nInitValue)
         End If
-        Using dt As DataTable = gclsDbSet.DataTable("SELECT NumValue FROM Setting WHERE " & sWhere)
-            If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return nInitValue
-            Return ThatsNullInt(dt.Rows(0)("NumValue"), nInitValue)
+        Using cmd As New OleDbCommand("SELECT NumValue FROM Setting WHERE [Type]=? AND [Name]=?", gclsDbSet.GetCon())
+            cmd.Parameters.Add("Type", OleDbType.Integer).Value = CInt(eSettingType)
+            cmd.Parameters.Add("Name", OleDbType.WChar).Value = sName
+            gclsDbSet.ConnectionOpen(cmd)
+            Try
+                Return ThatsNullInt(cmd.ExecuteScalar(), nInitValue)
+            Finally
+                gclsDbSet.ConnectionClose(cmd)
+            End Try
         End Using
     End Function
 
