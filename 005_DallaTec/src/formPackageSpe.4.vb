@@ -159,11 +159,6 @@ Partial Public Class formPackageSpe
                 If j > 8 Then Exit For
             End If
         Next
-        ' With no matching row there is no DataOrder for the code, so nothing is written.
-        If i >= dtSpe.Rows.Count Then
-            MsgBox("選んだ条件に合うデータがありません。", MsgBoxStyle.Exclamation, Me.Text)
-            Exit Sub
-        End If
 
         ' The new code is msValCode followed by DataOrder as five digits, so DataOrder 123 appends
         ' "00123".
