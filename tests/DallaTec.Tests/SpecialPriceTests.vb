@@ -121,13 +121,15 @@ Public Class SpecialPriceTests
                    End Sub),
             H.Wait(Function() H.OpenForm("バージョン情報") IsNot Nothing,
                    Sub()
-                       sBox = H.OpenForm("バージョン情報").Text
+                       ' Mono のメッセージボックスは本文を msgbox_text に持つ
+                       Dim frmBox As Form = H.OpenForm("バージョン情報")
+                       sBox = CStr(frmBox.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmBox))
                        H.OpenForm("バージョン情報").Close()
                    End Sub),
             H.Wait(Function() H.OpenForm("バージョン情報") Is Nothing, Sub() H.Named(H.Sheet(1), "cmdCancel").PerformClick()))
 
         Assert.True(bVisible)
-        Assert.Equal("バージョン情報", sBox)
+        Assert.Equal("バージョン = 1.0.0" & vbCrLf & vbCrLf & "パス = " & IO.Path.GetDirectoryName(GetType(clsSpecialB).Assembly.Location) & "\", sBox)
         Assert.Equal("-2", sCode)
     End Sub
 
