@@ -237,7 +237,7 @@ Module mdlSpe
         '別の版の名前（同じ番号）
         eControl = 1
         eDecimal = 7
-        eMustInput = 11     'CheckInputErr: 枠と項目が表示・有効で、
+        eMustInput = 11     'CheckInputErr: 枠と項目が表示・有効で、ePackFlag（Limit）が偽の項目を入力エラーにする
         eLink = 13
         eDataSource = 15
         ePackFlag = 20      'Limit が偽（題名が赤）の項目を入力エラーにする
