@@ -438,7 +438,7 @@ L_NEXT:
         ' four checkboxes and no combos, 96 beats the buttons' 61, giving 96 + frame + 8.
         Me.Height = IIf(intCheckBoxWidth > intCheckBoxHeight, IIf(intCheckBoxWidth > intComboBox1Height, intCheckBoxWidth, intComboBox1Height), IIf(intCheckBoxHeight > intComboBox1Height, intCheckBoxHeight, intComboBox1Height)) + (Me.Height - Me.ClientSize.Height) + ChkCondition(0).Top
 
-        Me.ShowDialog(frmParent)
+        G_ShowDialog(Me, frmParent)
 
         ' Esc and Cmd_Cancel both end here, through CancelButton and the button's DialogResult.
         If Me.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
@@ -497,10 +497,5 @@ ErrorHandler:
 		'依頼元にその旨を返す
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		
-	End Sub
-
-	' Mono の ShowDialog は、一度 Show して隠したフォームを無効のまま出すので、表示されたら有効に戻す
-	Private Sub formPlantCalc_VisibleChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.VisibleChanged
-		If Me.Visible Then Me.Enabled = True
 	End Sub
 End Class

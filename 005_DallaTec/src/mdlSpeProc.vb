@@ -239,11 +239,15 @@ Module mdlSpeProc
 
     ''' <summary>
     ''' モーダル表示。OK・キャンセルはフォームを隠して閉じるが、Mono は隠して終わったダイアログのために
-    ''' 無効にした他のフォームを戻さないので、表示前に有効だったフォームを有効に戻す。
+    ''' 無効にした他のフォームを戻さず、一度 Show して隠したフォームは自分も無効のまま出すので、
+    ''' 表示中は自分を、終わったら表示前に有効だったフォームを有効に戻す。
     ''' </summary>
     Public Sub G_ShowDialog(ByVal frm As Form, ByVal frmOwner As Form)
         Dim frmEnabled() As Form = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Enabled AndAlso f IsNot frm).ToArray()
+        Dim hVisible As EventHandler = Sub() If frm.Visible Then frm.Enabled = True
+        AddHandler frm.VisibleChanged, hVisible
         frm.ShowDialog(frmOwner)
+        RemoveHandler frm.VisibleChanged, hVisible
         For Each f As Form In frmEnabled
             If Not f.IsDisposed Then f.Enabled = True
         Next
