@@ -128,7 +128,7 @@ Partial Public Class formPackageSpe
                 ' Once the first field plus the next piece would reach 128 by GetLenB, bFirst
                 ' stays False. From then on every later piece goes to the second field, even a
                 ' short one.
-                If mdlSpeProc.GetLenB(sStand & sText) >= 128 Then bFirst = False
+                If mdlProc.GetLenB(sStand & sText) >= 128 Then bFirst = False
                 If bFirst Then
                     sStand = sStand & sText
                 Else
@@ -159,11 +159,6 @@ Partial Public Class formPackageSpe
                 If j > 8 Then Exit For
             End If
         Next
-        ' With no matching row there is no DataOrder for the code, so nothing is written.
-        If i >= dtSpe.Rows.Count Then
-            MsgBox("選んだ条件に合うデータがありません。", MsgBoxStyle.Exclamation, Me.Text)
-            Exit Sub
-        End If
 
         ' The new code is msValCode followed by DataOrder as five digits, so DataOrder 123 appends
         ' "00123".
