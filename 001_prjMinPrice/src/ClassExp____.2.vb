@@ -51,7 +51,7 @@ Partial Friend Class ClassExp国交省等
                 Case genumExpCalcMode.eCalc
                     Select Case geExp
                         Case genumExpDisp.eUser1, genumExpDisp.eUser2, genumExpDisp.eUser3, genumExpDisp.eUser4, genumExpDisp.eUser5
-                            mtExpPer(nMit).現場管理費.工種区分 = 経費範囲.ImageUp.Field4
+                            mtExpPer(nMit).ImageUp.基本率 = 経費範囲.ImageUp.Field4
                             ' For these modes no table lookup is done here. The jump goes straight
                             ' past it.
                             GoTo NEXT_CALC
@@ -97,7 +97,7 @@ NEXT_CALC:
 				mtTargetPrice(nMit).ImageUp = mtTargetPriceGassan(nMit).ImageUp
 				
 				'費率が求まる
-				If mnExp.ImageUp.基本率.Value = 1 And mtTargetPrice(nMit).直接工事費 > 0 Then
+				If mnExp.ImageUp.基本率.Value = 1 And mtTargetPrice(nMit).ImageUp > 0 Then
 					' The rate is back-derived from the entered amount and rounded up to 2 places.
 					' For example, 1,234,000 / 50,000,000 × 100 = 2.468, which becomes 2.47.
 					mtExpPer(nMit).ImageUp.全体率 = MdlProc.RoundUp(mtExpPrice(nMit).ImageUp / mtTargetPrice(nMit).ImageUp * 100, 2)
@@ -462,7 +462,7 @@ NEXT_CALC:
 
                 Select Case mtExpCalcMode(nMit).機器管理費
                     Case genumExpCalcMode.eFixedPrice
-                        Select Case GW_RoundDown(mtTargetPrice(nMit).純工事費, 0)
+                        Select Case GW_RoundDown(mtTargetPrice(nMit).機器単体費, 0)
                             Case Is > 0
                                 mtExpPer(nMit).機器間接費.機器管理費基本 = RoundUp(mtExpPrice(nMit).機器間接費 / mtTargetPrice(nMit).機器単体費 * 100, 2)
                             Case Else
