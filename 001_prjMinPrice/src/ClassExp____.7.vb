@@ -267,22 +267,12 @@ L0:
 
     '積上金額の登録
     Public Sub Save_ExpData(Optional ByVal nMitSitei As Integer = -1)
-        ' With the default -1 the totals of all four estimates are saved; any other value saves
-        ' the totals of that estimate only. A failed write moves on to the next statement without
+        ' The totals of all four estimates are saved whatever nMitSitei is, since the delete below
+        ' removes them all. A failed write moves on to the next statement without
         ' a message.
         On Error Resume Next
 
         Dim mit As Integer
-
-        Dim sMitS As Integer
-        Dim sMitE As Integer
-        If nMitSitei = -1 Then
-            sMitS = 0
-            sMitE = 3
-        Else
-            sMitS = nMitSitei
-            sMitE = nMitSitei
-        End If
 
         ' Every row of this Big with Sml above -1 is removed, whatever nMitSitei is. Rows with Sml
         ' -1 stay.
@@ -297,9 +287,9 @@ L0:
             End If
         Loop
 
-        ' Only the total rows 50 to 54 follow nMitSitei. The rate and adjustment rows below are
+        ' The total rows 50 to 54, like the rate and adjustment rows below, are
         ' always written for all four estimates.
-        For mit = sMitS To sMitE
+        For mit = 0 To 3
             ' Each Add starts a row and the assignments after it fill that row, so every field
             ' must be set before the next Add.
             gclsDataExp.Add(CInt(geExp), 50, 0, mit)
