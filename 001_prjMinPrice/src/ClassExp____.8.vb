@@ -321,7 +321,7 @@ Partial Friend Class ClassExp国交省等
 
                     With mclsGijyutusya
 
-                        Call .ClearQuant()
+                        If nMit = 0 Then Call .ClearQuant()
                         ' AddCode leaves the cursor on the found or new entry, so the following
                         ' Quant additions apply to that code. An empty code is never matched, so
                         ' each call with "" appends a new blank entry.
@@ -346,7 +346,7 @@ Partial Friend Class ClassExp国交省等
 
                     With mclsGijyutusyaSI
 
-                        Call .ClearQuant()
+                        If nMit = 0 Then Call .ClearQuant()
                         Call .AddCode(sGijyutCode)
 
                         '施工用機器で働単価分をカウント
