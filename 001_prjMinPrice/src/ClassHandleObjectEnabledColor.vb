@@ -81,7 +81,7 @@ Friend Class ClassHandleObjectEnabledColor
 									objTarget.Enabled = bEnabled
 									bObjectProcessed = True
 								Case menumObjectType.meTypeLabel 
-									If objTarget.Appearance = 1 Then
+									If DirectCast(objTarget, System.Windows.Forms.Label).FlatStyle = System.Windows.Forms.FlatStyle.Flat Or DirectCast(objTarget, System.Windows.Forms.Label).FlatStyle = System.Windows.Forms.FlatStyle.Standard Then
 										SetEnabledControl(objTarget, bEnabled)
 										bObjectProcessed = True
 									End If
@@ -102,7 +102,13 @@ Friend Class ClassHandleObjectEnabledColor
 			' Panel), are left unchanged but still searched for children. Processed controls are
 			' never searched further.
 			If (Not bObjectProcessed And objTarget.Controls.Count > 0) Then
-				SetEnabledChildFindControls(objTarget, ctrParent, bEnabled)
+				If (TypeOf objTarget Is System.Windows.Forms.Panel OrElse TypeOf objTarget Is System.Windows.Forms.TabControl) AndAlso objTarget.Parent Is ctrParent Then
+					' A Panel or TabControl directly under ctrParent becomes the parent of its own children.
+					Dim objContainer As Object = objTarget
+					SetEnabledChildFindControls(objTarget, objContainer, bEnabled)
+				Else
+					SetEnabledChildFindControls(objTarget, ctrParent, bEnabled)
+				End If
 			End If
 		Next objTarget
 		
@@ -156,7 +162,13 @@ Friend Class ClassHandleObjectEnabledColor
 			End Select
 			
 			If (Not bObjectProcessed And objTarget.Controls.Count > 0) Then
-				SetEnabledChildFindControls(objTarget, ctrParent, bEnabled)
+				If (TypeOf objTarget Is System.Windows.Forms.Panel OrElse TypeOf objTarget Is System.Windows.Forms.TabControl) AndAlso objTarget.Parent Is ctrParent Then
+					' A Panel or TabControl directly under ctrParent becomes the parent of its own children.
+					Dim objContainer As Object = objTarget
+					SetEnabledChildFindControls(objTarget, objContainer, bEnabled)
+				Else
+					SetEnabledChildFindControls(objTarget, ctrParent, bEnabled)
+				End If
 			End If
 		Next objTarget
 	End Sub
@@ -174,11 +186,11 @@ Friend Class ClassHandleObjectEnabledColor
 		With objTarget
 			If bEnabled = True Then
 				Select Case GetObjectType(objTarget)
-					Case menumObjectType.meTypeText, menumObjectType.meTypeCombo, menumObjectType.meTypeOption, menumObjectType.meTypeLabelA, menumObjectType.meTypeListBox
+					Case menumObjectType.meTypeText, menumObjectType.meTypeCombo, menumObjectType.meTypeOption, menumObjectType.meTypeLabelA, menumObjectType.meTypeListBox, menumObjectType.meTypeNumericUpDown
 						bFlg = Not LoadColorProperty(objTarget)
 					Case menumObjectType.meTypeLabel
 						bFlg = Not LoadColorProperty(objTarget)
-					' CheckBoxes, NumericUpDowns and other types without saved colours always get
+					' CheckBoxes and other types without saved colours always get
 					' the system Control colours back.
 					Case Else
 						bFlg = True
@@ -427,6 +439,8 @@ Friend Class ClassHandleObjectEnabledColor
 			Case menumObjectType.meTypeLabelA
 				SaveColorProperty(objTarget)
 			Case menumObjectType.meTypeListBox
+				SaveColorProperty(objTarget)
+			Case menumObjectType.meTypeNumericUpDown
 				SaveColorProperty(objTarget)
 		End Select
 		
