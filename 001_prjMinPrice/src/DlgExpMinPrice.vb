@@ -52,7 +52,7 @@ Friend Class DlgExpMinPrice
                 Next i
                 ' Calc reads MitIndex, so it is set after the price column has been refilled and
                 ' before recalculating.
-                mclsMinPrice.MitIndex(lMitIndex) = CShort(cbo.SelectedIndex)
+                mclsMinPrice.MitIndex(lMitIndex) = CShort(cbo.Items.Item(cbo.SelectedIndex).ItemData)
                 mclsMinPrice.Calc()
                 Call SetResult()
             End If
