@@ -80,6 +80,7 @@ Friend Class DlgExpMinPriceEdit
 
 		With gridList
 			If .Row >= .Rows.Fixed Then
+				Call SaveSub() ' 前に選択されていた階層を保存
 				lMdl = GetMaxMdlIndex()
                 ' The name is cut to 255 GetLenB units, the same limit as the name fields. The
                 ' copy is appended at the end, and the selection stays on the source row.
@@ -186,6 +187,7 @@ Friend Class DlgExpMinPriceEdit
 		Dim lRow As Integer
 		Dim lIndex As Integer
 		Dim lCol As Integer
+		Dim lSml As Integer
 		Dim sSQL As String
 
 		With cboCompareIndex
@@ -321,8 +323,8 @@ Friend Class DlgExpMinPriceEdit
 					If lIndex > -1 Then
 
 						' Rows below Sml 100 or at 400 and above are skipped. The query orders by
-						' Sml, so the parts are appended in saved order, each followed by vbTab,
-						' the same form SaveSub writes.
+						' Sml, so the parts are appended in saved order, joined by vbTab.
+						' SaveSub's form, with a trailing vbTab, loads the same.
 						Select Case ThatsNullNum(dtSubWork.Rows(lRow)("Sml"), 0)
 							Case Is < 100
 								lCol = -1
@@ -340,7 +342,8 @@ Friend Class DlgExpMinPriceEdit
 						End Select
 						
 						If lCol > -1 Then
-                            gridList.Item(lIndex, lCol) = gridList.Item(lIndex, lCol) & ThatsNull(dtSubWork.Rows(lRow)("Text1")) & vbTab
+                            lSml = ThatsNullNum(dtSubWork.Rows(lRow)("Sml"), 0)
+                            gridList.Item(lIndex, lCol) = gridList.Item(lIndex, lCol) & IIf(lSml = 100 Or lSml = 300 Or (lSml > 200 And lSml < 210), "", vbTab) & ThatsNull(dtSubWork.Rows(lRow)("Text1"))
 						End If
 					End If
 				Next lRow

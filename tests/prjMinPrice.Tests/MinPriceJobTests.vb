@@ -199,7 +199,7 @@ Public Class MinPriceJobTests
 	<Fact>
 	Sub 制限価格基準選択_EditsTheRuleSetsAndExplainsTheChosenOneOnTheEstimate()
 		Dim seen As New List(Of String), shownFirst As String() = Nothing, edited As String() = Nothing, pasted As String() = Nothing
-		Dim afterDoubleClick As String() = Nothing, emptySet As String() = Nothing, copied As String = Nothing
+		Dim afterDoubleClick As String() = Nothing, emptySet As String() = Nothing, copied As String = Nothing, unopenedRule As Decimal
 		Dim names As Func(Of DlgExpMinPriceList, String) = Function(d) String.Join(",", Enumerable.Range(1, d.grid.Rows.Count - 1).Select(Function(r) CStr(d.grid(r, 1))))
 		Dim pick As Action(Of DlgExpMinPriceList, String) = Sub(d, name) d.grid.Row = d.grid.FindRow(name, 1, 1, True, True, False)
 		Dim click As Action(Of Control) = Sub(c) GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
@@ -283,6 +283,7 @@ Public Class MinPriceJobTests
 												  End Sub),
 						 Answer("Yes"),
 						 A(Of DlgExpMinPriceList)(Sub(d)
+													  unopenedRule = gclsDbExp.ExecuteScalarNum("SELECT COUNT(*) FROM MinPrice WHERE Mdl=2 AND Big=(SELECT Big FROM MinPrice WHERE Mdl=0 AND Sml=0 AND Text1='調査基準（編集）')")
 													  pick(d, "調査基準（編集）")
 													  d.cmdDel.PerformClick()
 													  seen.Add(names(d))
@@ -320,6 +321,8 @@ Public Class MinPriceJobTests
 					 {afterDoubleClick(0), afterDoubleClick(7), afterDoubleClick(8)})
 		' A new set has no rules yet, and shows none of the set chosen before.
 		Assert.Equal({"名称|（新しい基準）"}, emptySet)
+		' The rule not opened in the editor is saved back as one part a cell (an empty 入力3 among them), none added.
+		Assert.Equal(8D, unopenedRule)
 	End Sub
 
 	<Fact>
