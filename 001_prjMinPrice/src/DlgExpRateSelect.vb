@@ -137,7 +137,7 @@ Friend Class DlgExpRateSelect
                 Next
             End If
 
-            If .Row < .Rows.Fixed AndAlso .Rows.Count - 1 > .Rows.Fixed Then .Row = .Rows.Fixed
+            If .Row < .Rows.Fixed AndAlso .Rows.Count > .Rows.Fixed Then .Row = .Rows.Fixed
             ' Guarded because Row stays below Fixed when nothing is current, and ShowCell needs a
             ' real row.
             If .Row >= .Rows.Fixed Then .ShowCell(.Row, .Col)
@@ -274,7 +274,6 @@ ErrorHandler:
                 Case genumExpDisp.ePrice
                     mExpSelect = genumExpDisp.ePrice
                 Case Else
-                    Me.DialogResult = System.Windows.Forms.DialogResult.OK
                     ' The shared dlgExpCalc instance is reused and is only recreated when it is
                     ' Nothing or disposed.
                     If dlgExpCalc Is Nothing OrElse dlgExpCalc.IsDisposed Then dlgExpCalc = New formExpCalc

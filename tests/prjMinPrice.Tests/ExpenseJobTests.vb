@@ -109,6 +109,9 @@ Public Class ExpenseJobTests
 		a.Add(Of prjMinPrice.formExpCalc)(Sub(d)
 											  Pick(d.grid工種区分, 1)
 											  d.cmdCancel.PerformClick()
+											  ' The kind list comes back after a cancel; it is cancelled too.
+											  Dim sel = Application.OpenForms.OfType(Of prjMinPrice.DlgExpRateSelect)().First()
+											  sel.BeginInvoke(Sub() sel.cmdCancel.PerformClick())
 										  End Sub)
 		Dim w = MainWindow.Run(Sub(frm)
 								   frm.cmdConstInfo.PerformClick()
@@ -186,6 +189,9 @@ Public Class ExpenseJobTests
 		a.Add(Of prjMinPrice.formExpCalc)(Sub(d)
 											  d.cmd冬季.PerformClick()
 											  d.cmdCancel.PerformClick()
+											  ' The kind list comes back after a cancel; it is cancelled too.
+											  Dim sel = Application.OpenForms.OfType(Of prjMinPrice.DlgExpRateSelect)().First()
+											  sel.BeginInvoke(Sub() sel.cmdCancel.PerformClick())
 										  End Sub)
 		a.Add(Of prjMinPrice.DlgExpCalcTouki)(Sub(d)
 												  kept = String.Join(",", d._Opt_1.Checked, d.cboTiiki.Text, d.dtp0.Value.ToString("yyyy/MM/dd"), d.dtp1.Value.ToString("yyyy/MM/dd"), d.TxtPer.Text)
