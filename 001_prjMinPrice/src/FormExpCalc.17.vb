@@ -40,9 +40,15 @@ Partial Friend Class formExpCalc
         mudtKiki.cKikiHosei = cKikiHosei
 
                     Dim lIndex As Integer
-                    ' Only as many entries as the stored arrays already hold are copied, and their
-                    ' size is set by Get機器間接費. An input array that is shorter raises errors that
-                    ' Resume Next skips.
+                    ' The stored arrays are resized to the input arrays before the entries are
+                    ' copied. An input array that is shorter than sCode or sCodeSI raises errors
+                    ' that Resume Next skips.
+                    ReDim mudtKiki.sCode(UBound(sCode))
+                    ReDim mudtKiki.cQuantA(UBound(sCode))
+                    ReDim mudtKiki.cQuantB(UBound(sCode))
+                    ReDim mudtKiki.sCodeSI(UBound(sCodeSI))
+                    ReDim mudtKiki.cQuantSIA(UBound(sCodeSI))
+                    ReDim mudtKiki.cQuantSIB(UBound(sCodeSI))
                     For lIndex = 0 To UBound(mudtKiki.sCode)
                         mudtKiki.sCode(lIndex) = sCode(lIndex)
                         mudtKiki.cQuantA(lIndex) = cQuantA(lIndex)
