@@ -47,24 +47,32 @@ Friend Module MdlExpCalc
       '２重処理の場合は、ここでgclsDbWorkのDBへ接続しておく
       gclsDbWork.ConnectionOpen(cSub, False)
 
-      ' Every named geExp value returns here, so the close and the renumbering below run only for
-      ' the other values.
+      ' Every named geExp value closes the connection and returns here, so the renumbering below
+      ' runs only for the other values.
       Select Case geExp
          Case genumExpDisp.eKoukyo
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.eMinkan
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.eDenki
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.ePrice
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.eUser1, genumExpDisp.eUser2, genumExpDisp.eUser3, genumExpDisp.eUser4, genumExpDisp.eUser5
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.eKokudoUnit
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.eUserUnit
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case genumExpDisp.eSuidouSai
+            gclsDbWork.ConnectionClose(cSub, False)
             Exit Sub
          Case Else
             ExpCalc_その他()
@@ -667,8 +675,8 @@ Last:
                            '小計の計算
                            For nKind = 0 To 3
                               For nMit = 0 To 3
-                                 cTotal(nKind, nMit) = RoundHeadTotal(cTotal(nKind, nMit), nKind)
-                                 cTotalKHead(nKind, nMit) = RoundHeadTotal(cTotalKHead(nKind, nMit), nKind)
+                                 cTotal(nMit, nKind) = RoundHeadTotal(cTotal(nMit, nKind), nKind)
+                                 cTotalKHead(nMit, nKind) = RoundHeadTotal(cTotalKHead(nMit, nKind), nKind)
                               Next nMit
                               cTotalHead(nKind) = RoundHeadTotal(cTotalHead(nKind), nKind)
                               cTotalKHeadOne(nKind) = RoundHeadTotal(cTotalKHeadOne(nKind), nKind)
