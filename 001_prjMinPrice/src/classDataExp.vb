@@ -406,7 +406,6 @@ Public Class classDataExp
             Kind = 0
             If CheckCurrentPotion() Then
                 Kind = mtExp(mlCurrentPos).Kind
-                Me.bNeedSort = False
             End If
         End Get
         Set(ByVal Value As Integer)
