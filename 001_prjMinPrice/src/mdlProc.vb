@@ -951,4 +951,15 @@ L0:
     End Function
 
 
+    ''' <summary>
+    ''' カンマまたはダブルクォートを含む値をCSV用に囲む
+    ''' </summary>
+    Public Function CsvField(ByVal value As Object) As String
+        Dim s As String = Convert.ToString(value)
+        If s.Contains(",") OrElse s.Contains("""") Then
+            s = """" & s.Replace("""", """""") & """"
+        End If
+        Return s
+    End Function
+
 End Module
