@@ -532,9 +532,9 @@ Public Class classDataPublic
             Return mlCurrentPos
         End Get
         Set(ByVal value As Integer)
-            ' The check is made on the cursor before the assignment, and the new value is stored
-            ' as given.
-            If CheckCurrentPotion() = True Then
+            ' The new value is stored when the cursor is on the list or the value is a valid index;
+            ' otherwise the assignment is ignored.
+            If CheckCurrentPotion() OrElse (value >= 0 AndAlso value < mlPublicCount) Then
                 mlCurrentPos = value
             End If
         End Set
