@@ -1286,16 +1286,16 @@ Public Class classDataUsedCris
     End Property
 
     ''' <summary>
-    ''' Setting is ignored while the cursor is off the list, including on an empty list. The new
-    ''' value itself is not range-checked, so pass 0 to Count - 1, or the properties return
-    ''' defaults.
+    ''' Setting is ignored while both the cursor and the new value are off the list, including on
+    ''' an empty list. When the cursor is on the list, the new value itself is not range-checked,
+    ''' so pass 0 to Count - 1, or the properties return defaults.
     ''' </summary>
     Public Property CurrentPos() As Integer
         Get
             CurrentPos = mlCurrentPos
         End Get
         Set(ByVal Vaule As Integer)
-            If CheckCurrentPotion() Then
+            If CheckCurrentPotion() OrElse (Vaule >= 0 AndAlso Vaule < mlUsedCriCount) Then
                 mlCurrentPos = Vaule
             End If
         End Set
@@ -1486,9 +1486,10 @@ Public Class classDataUsedCris
                 ReDim Preserve mclsUsedCris(mlUsedCriCount - 1)
             Else
                 mlUsedCriCount = 0
-                ' Without Preserve, the array is re-created with a single empty (Nothing) slot,
-                ' unlike Clear, which puts a blank item there.
+                ' Without Preserve, the array is re-created with a single slot, and a blank item
+                ' is put there as Clear does.
                 ReDim mclsUsedCris(0)
+                mclsUsedCris(0) = New classDataUsedCri
             End If
         End If
 
@@ -2160,10 +2161,9 @@ Public Class classDataUsedCris
             Next nIndex
         Else
             For nIndex = 1 To Me.mlUsedCriCount - dt.Rows.Count
-                ' Delete with no argument removes the item at the cursor, not the last one. Which
-                ' slots are kept matters little, because the listed fields of every kept slot are
-                ' overwritten below.
-                Me.Delete()
+                ' Each pass removes the last item. Which slots are kept matters little, because
+                ' the listed fields of every kept slot are overwritten below.
+                Me.Delete(Me.mlUsedCriCount - 1)
             Next nIndex
         End If
 
