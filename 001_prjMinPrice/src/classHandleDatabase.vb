@@ -129,7 +129,7 @@ Friend Class classHandleDatabase
                 'データベースがクローズされているときは何もしない
             Else
                 ' Only the holder of the key closes. Any other key leaves the connection open.
-                If mvConnectionCloseKey.Equals(vKey) Then
+                If mvConnectionCloseKey IsNot Nothing AndAlso mvConnectionCloseKey.Equals(vKey) Then
                     '接続をクローズにする
                     con.Close()
                     mvConnectionCloseKey = Nothing
@@ -211,9 +211,11 @@ Friend Class classHandleDatabase
             mOleDbTransaction.Dispose()
             ' The previous transaction is discarded without being committed.
             mOleDbTransaction = Nothing
-            ' The flag stays cleared when the connection is still open. A commit or rollback of
-            ' the new transaction will then leave the connection open.
-            mbTransactionOpenCon = False
+            ' The flag is kept while the connection is still open, so a commit or rollback of the
+            ' new transaction closes it only if an earlier call opened it.
+            If con.State <> ConnectionState.Open Then
+                mbTransactionOpenCon = False
+            End If
         End If
 
         '接続をオープンにする
@@ -283,21 +285,23 @@ Friend Class classHandleDatabase
             bOpenCon = True
         End If
 
-        Using Comm As New Data.OleDb.OleDbCommand(sQuery, con)
-            Comm.UpdatedRowSource = UpdateRowSource.OutputParameters
-            If mOleDbTransaction IsNot Nothing Then
-                ' ADO.NET refuses to run a command on a connection that has a pending transaction
-                ' unless the command is given that transaction. That is why every command here is
-                ' enlisted when mOleDbTransaction is set.
-                Comm.Transaction = mOleDbTransaction
+        Try
+            Using Comm As New Data.OleDb.OleDbCommand(sQuery, con)
+                Comm.UpdatedRowSource = UpdateRowSource.OutputParameters
+                If mOleDbTransaction IsNot Nothing Then
+                    ' ADO.NET refuses to run a command on a connection that has a pending transaction
+                    ' unless the command is given that transaction. That is why every command here is
+                    ' enlisted when mOleDbTransaction is set.
+                    Comm.Transaction = mOleDbTransaction
+                End If
+                Dim lRowCount = Comm.ExecuteNonQuery()
+            End Using
+        Finally
+            If bOpenCon Then
+                '接続をクローズにする
+                con.Close()
             End If
-            Dim lRowCount = Comm.ExecuteNonQuery()
-        End Using
-
-        If bOpenCon Then
-            '接続をクローズにする
-            con.Close()
-        End If
+        End Try
     End Sub
 
     '**************************************************************************************************
@@ -314,16 +318,15 @@ Friend Class classHandleDatabase
             bOpenCon = True
         End If
 
-        Using Comm As New Data.OleDb.OleDbCommand()
-            'コマンドの各プロパティを指定する
-            Comm.Connection = con
-            Comm.CommandText = sQuery
-            'アクティブなトランザクションの設定
-            If mOleDbTransaction IsNot Nothing Then
-                Comm.Transaction = mOleDbTransaction
-            End If
-            Adpt.SelectCommand = Comm
-        End Using
+        Dim Comm As New Data.OleDb.OleDbCommand()
+        'コマンドの各プロパティを指定する
+        Comm.Connection = con
+        Comm.CommandText = sQuery
+        'アクティブなトランザクションの設定
+        If mOleDbTransaction IsNot Nothing Then
+            Comm.Transaction = mOleDbTransaction
+        End If
+        Adpt.SelectCommand = Comm
 
         ' The connection is left open if this call opened it, because the returned adapter still
         ' needs it. Closing it is up to the caller.
@@ -343,8 +346,8 @@ Friend Class classHandleDatabase
         Dim bOpenCon As Boolean = False
         Dim lnRetry As Integer
 
-        ' Returns Nothing when ConnectionPath has never been set. In every other case a table is
-        ' returned, even an empty one.
+        ' Returns Nothing when ConnectionPath has never been set or when the query fails.
+        ' Otherwise a table is returned, even an empty one.
         If Not con.ConnectionString.Length > 0 Then
             Return Nothing
         End If
@@ -357,8 +360,7 @@ Friend Class classHandleDatabase
         End If
 
         ' Up to 10 attempts, each closing and reopening the connection after a failure. If all 10
-        ' fail, no exception is raised and the table comes back with whatever Fill managed to
-        ' load.
+        ' fail, or a failure occurs while a transaction is active, Nothing is returned.
         lnRetry = 10
         While lnRetry > 0
             Using Comm As New Data.OleDb.OleDbCommand()
@@ -388,8 +390,15 @@ Friend Class classHandleDatabase
                         con.Open()
                     Catch ex As Exception
                         lnRetry = lnRetry - 1
-                        con.Close()
-                        con.Open()
+                        If mOleDbTransaction IsNot Nothing OrElse lnRetry <= 0 Then
+                            ' 失敗ならNothing を返す
+                            DT.Dispose()
+                            DT = Nothing
+                            lnRetry = -1
+                        Else
+                            con.Close()
+                            con.Open()
+                        End If
                     End Try
                 End Using
             End Using
@@ -461,15 +470,19 @@ Friend Class classHandleDatabase
             'コマンドの各プロパティを指定する
             Comm.Connection = con
             Comm.CommandText = sQuery
-            Comm.CommandType = CommandType.TableDirect
+            Comm.CommandType = CommandType.Text
             'アクティブなトランザクションの設定
             If mOleDbTransaction IsNot Nothing Then
                 Comm.Transaction = mOleDbTransaction
             End If
-            ' CloseConnection makes closing the reader also close the shared connection, even if
-            ' it was already open before this call. The caller has to close the reader to release
+            ' CloseConnection is used only when this call opened the connection, so an already
+            ' open connection stays open. The caller has to close the reader to release
             ' the connection.
-            myReader = Comm.ExecuteReader(CommandBehavior.CloseConnection)
+            If bOpenCon Then
+                myReader = Comm.ExecuteReader(CommandBehavior.CloseConnection)
+            Else
+                myReader = Comm.ExecuteReader()
+            End If
         End Using
 
         ExecuteReader = myReader
@@ -497,7 +510,7 @@ Friend Class classHandleDatabase
             'コマンドの各プロパティを指定する
             Comm.Connection = con
             Comm.CommandText = sQuery
-            Comm.CommandType = CommandType.TableDirect
+            Comm.CommandType = CommandType.Text
             'アクティブなトランザクションの設定
             If mOleDbTransaction IsNot Nothing Then
                 Comm.Transaction = mOleDbTransaction
@@ -557,7 +570,7 @@ Friend Class classHandleDatabase
             'コマンドの各プロパティを指定する
             Comm.Connection = con
             Comm.CommandText = sQuery
-            Comm.CommandType = CommandType.TableDirect
+            Comm.CommandType = CommandType.Text
             'アクティブなトランザクションの設定
             If mOleDbTransaction IsNot Nothing Then
                 Comm.Transaction = mOleDbTransaction
@@ -593,7 +606,7 @@ Friend Class classHandleDatabase
             'コマンドの各プロパティを指定する
             Comm.Connection = con
             Comm.CommandText = sQuery
-            Comm.CommandType = CommandType.TableDirect
+            Comm.CommandType = CommandType.Text
             'アクティブなトランザクションの設定
             If mOleDbTransaction IsNot Nothing Then
                 Comm.Transaction = mOleDbTransaction
@@ -1013,7 +1026,7 @@ Friend Class classHandleDatabase
             End If
 
         Catch ex As Exception
-
+            Throw
         Finally
             ' Outside loop mode, every object is released after each record, so the next AddNew
             ' reloads the schema.
@@ -1187,11 +1200,11 @@ Friend Class classHandleDatabase
             builder = New System.Data.OleDb.OleDbCommandBuilder(mEditAdapter)
             builder.QuotePrefix = "["
             builder.QuoteSuffix = "]"
-            ' Writes every change made to the table since EditTable. Any error is discarded in the
-            ' catch, and the table is released regardless.
+            ' Writes every change made to the table since EditTable. Any error is raised to the
+            ' caller, and the table is released regardless.
             mEditAdapter.Update(mEditTable)
         Catch ex As Exception
-
+            Throw
         Finally
             'テーブル変換オブジェクトの使用後の処理
             builder.Dispose()
