@@ -185,8 +185,8 @@ Partial Friend Class formExpCalc
                         .Item(lngRow, "Total1") = ""
                     Case 99
                         SetGridBackColorOLE(Me.gridRitu0, lngRow, .Cols("Name1").Index, lngRow, .Cols("Total1").Index, Color_Value.工種の背景色.Level4)
-                        ' Under Result1 = 99 this colours Total2 on the same row.
-                        SetGridBackColor(Me.gridRitu0, lngRow, .Cols("Total2").Index, lngRow, .Cols("Total2").Index, .Styles.Fixed.BackColor)
+                        ' Under Result1 = 99 this colours Total1 on the same row.
+                        SetGridBackColor(Me.gridRitu0, lngRow, .Cols("Total1").Index, lngRow, .Cols("Total1").Index, .Styles.Fixed.BackColor)
                 End Select
                 lngRes2 = ThatsNullNum(.Item(lngRow, "Result2"), 0)
                 Select Case lngRes2
