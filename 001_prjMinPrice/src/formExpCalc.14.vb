@@ -279,10 +279,10 @@ Err_Renamed:
         End Select
 
         ' Centring uses the working area of the screen the form is on. For example, a working
-        ' width of 1920 and a form width of 500 give Left = 710.
+        ' width of 1920 starting at 0 and a form width of 500 give Left = 710.
         If mbHideMode = False Then
-            Me.Left = (System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-            Me.Top = (System.Windows.Forms.Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+            Me.Left = System.Windows.Forms.Screen.GetWorkingArea(Me).Left + (System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+            Me.Top = System.Windows.Forms.Screen.GetWorkingArea(Me).Top + (System.Windows.Forms.Screen.GetWorkingArea(Me).Height - Me.Height) / 2
         End If
 
 Err_Renamed:
