@@ -185,7 +185,6 @@ Partial Friend Class frmHead
 
 
         Dim bunData As dlgFileOpen
-        bunData = New dlgFileOpen()
 
         sDbName = ""
 
@@ -242,6 +241,7 @@ Partial Friend Class frmHead
             ' With several matches the last one found is replaced by the user's choice. A cancel
             ' leaves sPath empty, so nothing is saved and the next call searches again.
             If k > 1 Then
+                bunData = New dlgFileOpen()
                 bunData.Cancel = False
                 bunData.Explain = "使用する経費ファイルを選択して下さい。"
                 bunData.ShowDialog()
