@@ -50,6 +50,8 @@ Partial Friend Class frmHead
             Call SetEnabledButton()
 
             mbEdited = True
+        Else
+            dlg.Dispose()
         End If
 
         ' With Resume Next, any failure above is skipped silently and the error is cleared here. A
@@ -220,6 +222,8 @@ Partial Friend Class frmHead
             Call SetLabelInfomation()
 
             mbEdited = True
+        Else
+            dlg.Dispose()
         End If
 
         If Err.Number Then
