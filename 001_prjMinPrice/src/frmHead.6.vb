@@ -571,11 +571,11 @@ Partial Friend Class frmHead
                 GoTo EXIT_Renamed
             End If
 
-            lNowRow = e.Row
+            lNowRow = .Row
             ' Setting Row and Col resets RowSel and ColSel, so they are read first and written
             ' back after.
             lRelayPos = .RowSel
-            lCol = e.Col
+            lCol = .Col
             lColSel = .ColSel
 
             .Row = lNowRow
