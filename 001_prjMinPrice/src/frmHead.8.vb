@@ -3,8 +3,8 @@ Partial Friend Class frmHead
 
     ''' <summary>
     ''' Calls DeleteHeadNo for nHeadNo, then writes one record per grid row from the start row
-    ''' through gSetPos(1). A failing statement is skipped and the rest of the row is still written.
-    ''' No error reaches the caller or the user.
+    ''' through gSetPos(1) - 1. A failing statement is skipped and the rest of the row is still
+    ''' written. No error reaches the caller or the user.
     ''' </summary>
     Sub gSave_工種内訳書(ByVal nHeadNo As Integer)
         On Error Resume Next
@@ -30,8 +30,8 @@ Partial Friend Class frmHead
         ' Generated codes are handed out in row order, so the first two rows outside the ranges
         ' get 50003 and 50004.
         nCode = 50003
-        ' The upper bound is inclusive here, unlike gHeadSave4's gSetPos(eTaget) - 1.
-        For LoopCountX As Short = lRow To gSetPos(1)
+        ' The upper bound is gSetPos(1) - 1, as with gHeadSave4's gSetPos(eTaget) - 1.
+        For LoopCountX As Short = lRow To gSetPos(1) - 1
             gclsDataHead.Add()
             gclsDataHead.HeadNo = nHeadNo
             ' ID is the grid row number, so it starts at the first saved row, not at 1.

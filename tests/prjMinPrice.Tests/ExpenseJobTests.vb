@@ -66,7 +66,7 @@ Public Class ExpenseJobTests
 	<Fact>
 	Sub 工事情報_KeepsTheEnteredValuesTheTaxRateAndTheOrderersEnteredBefore()
 		Dim orderer As String = "発注者" & Guid.NewGuid().ToString("N").Substring(0, 6)
-		Dim a As New Answers, labels As String = Nothing, tax As Object = Nothing, again As String = Nothing, afterCancel As String = Nothing
+		Dim a As New Answers, labels As String = Nothing, tax As Object = Nothing, again As String = Nothing, afterCancel As String = Nothing, heads As Long
 		a.Add(Of prjMinPrice.dlgInfo)(Sub(d)
 										  d.cboOrder.Text = orderer : d.txtName.Text = "護岸工事" : d.txtPrice.Text = "12345678"
 										  d.optMethod(2).Checked = True
@@ -81,6 +81,7 @@ Public Class ExpenseJobTests
 		Dim w = MainWindow.Run(Sub(frm)
 								   frm.cmdConstInfo.PerformClick()
 								   labels = frm.lblConstInfo.Text
+								   heads = prjMinPrice.gclsDataHead.Count
 								   tax = prjMinPrice.gclsDbSet.ExecuteScalarNum("SELECT Result FROM SetOption WHERE [ID]=7")
 								   frm.cmdConstInfo.PerformClick()
 								   afterCancel = frm.lblConstInfo.Text
@@ -92,6 +93,8 @@ Public Class ExpenseJobTests
 		Assert.Equal(8D, CDec(tax))
 		Assert.Equal(orderer & ",護岸工事,12,345,678,True,8", again)
 		Assert.Equal(labels, afterCancel)
+		' The breakdown saved after ① holds the grid's rows, and there are none yet.
+		Assert.Equal(0L, heads)
 	End Sub
 
 	<Fact>
