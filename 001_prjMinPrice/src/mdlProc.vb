@@ -664,7 +664,7 @@ L0:
         sFNm = Replace(sFNm, ">", "＞")
         sFNm = Replace(sFNm, "|", "｜")
         sFNm = Replace(sFNm, "!", "！")
-        sFNm = Replace(sFNm, "$", "＆")
+        sFNm = Replace(sFNm, "$", "＄")
         sFNm = Replace(sFNm, "%", "％")
         sFNm = Replace(sFNm, "#", "＃")
         ' CRLF is replaced before CR and LF alone, so a CRLF pair turns into one space rather than
