@@ -109,7 +109,7 @@ Public Class BreakdownSheetImporter
         sY = 1
 
         ' The heading here is in column 2. If it is not found, nothing is stored.
-        Do While sY < EndY
+        Do While sY <= EndY
             If xlsSheet.Cells(sY, 2).Text = "工事区分・工種・種別" Then
                 sY = sY + 1
                 Exit Do
@@ -117,7 +117,7 @@ Public Class BreakdownSheetImporter
             sY = sY + 1
         Loop
 
-        Do While sY < EndY
+        Do While sY <= EndY
             System.Array.Clear(sXls, 0, sXls.Length)
             sXls(18) = "0"
             sXls(19) = "0"
