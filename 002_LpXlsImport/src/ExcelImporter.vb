@@ -94,8 +94,8 @@ Public Class ExcelImporter
 		' Each sheet gets an equal slice of the 0 to 100 bar. With 3 sheets, the second call runs
 		' from 33 to 66.
 		flg = Int(100 / xlsBook.Worksheets.Count) * mlCalcSheetCount
-		' True only when this method has already run as many times as the workbook has sheets.
-		If mlCalcSheetCount = xlsBook.Worksheets.Count Then
+		' True only when this call is for the last sheet of the workbook.
+		If mlCalcSheetCount + 1 = xlsBook.Worksheets.Count Then
 			Gage = 100
 		Else
 			Gage = Int(100 / xlsBook.Worksheets.Count) * (mlCalcSheetCount + 1)
@@ -188,16 +188,15 @@ Public Class ExcelImporter
 			sBuf(26) = Trim(objShe.Cells(i + 1, 5).Text)
 			sBuf(27) = ThatsNullNum(objShe.Cells(i + 1, 7).Text, 0)
 			sMonth = Trim(objShe.Cells(i + 1, 16).Text)
-			' The 代価表 form drops hyphens before the digits are taken. Field 34 gets the document
+			' The 代価表 form takes the same weighted number as the 代価表 page headers. Field 34 gets the document
 			' index used in GetDocumentNames: 6 for 内訳書 and 7 for 代価表.
 			If sMonth Like "第*号内訳書" Then
 				sMonth = GetNumInText(sMonth)
 				sBuf(33) = sMonth
 				sBuf(34) = 6
 			ElseIf sMonth Like "第*号代価表" Then
-				sMonth = Replace(sMonth, "-", "")
-				sMonth = GetNumInText(sMonth)
-				sBuf(33) = sMonth
+				sMonth = Mid(sMonth, 2, Len(sMonth) - 5)
+				sBuf(33) = GetDaikaNum(sMonth)
 				sBuf(34) = 7
 			End If
 			sBuf(35) = ""
@@ -226,7 +225,7 @@ Public Class ExcelImporter
 			i = i + 2
 			
 			'1ページ=32行
-			If (i - 1) Mod 32 = 0 Then
+			If i Mod 32 = 0 Then
 				lPageNo = lPageNo + 1
 				i = i + 4
 			End If
@@ -617,6 +616,30 @@ Public Class ExcelImporter
 		End If
 		
 		XlsToMdbDaika = lRtn
+	End Function
+	
+	Private Function GetDaikaNum(ByVal sText As String) As Integer
+		' Same weighting as the 代価表 page header number.
+		Dim sParts() As String
+		Dim j As Integer
+		Dim lNum As Integer
+		sParts = Split(Trim(sText), "-")
+		lNum = 0
+		For j = UBound(sParts) To 0 Step -1
+			If IsNumeric(sParts(j)) Then
+				lNum = lNum + ThatsNullNum(sParts(j), 0) * 100 ^ Math.Abs(j - UBound(sParts))
+			Else
+				Select Case sParts(j)
+					Case "A"
+						lNum = lNum + 10000
+					Case "B"
+						lNum = lNum + 20000
+					Case "C"
+						lNum = lNum + 30000
+				End Select
+			End If
+		Next
+		GetDaikaNum = lNum
 	End Function
 	
 	Private Sub Class_Initialize_Renamed()
