@@ -90,9 +90,9 @@ Public Class ExcelReportImporter
         'プログレスバーの範囲
         lCalcStart = Int(100 / xlsBook.Worksheets.Count) * mlCalcSheetCount
         ' Each call gets an equal share of 0 to 100 by call order: with 4 sheets the third call
-        ' gets 50 to 75. Int truncates, so with 3 sheets each share is 33 wide and the last call
-        ' ends at 99.
-        If mlCalcSheetCount = xlsBook.Worksheets.Count Then
+        ' gets 50 to 75. Int truncates, so with 3 sheets each share is 33 wide, and the last call
+        ' is extended to end at 100.
+        If mlCalcSheetCount + 1 = xlsBook.Worksheets.Count Then
             lCalcEnd = 100
         Else
             lCalcEnd = Int(100 / xlsBook.Worksheets.Count) * (mlCalcSheetCount + 1)
@@ -633,7 +633,7 @@ NextWork:
                 lRowOffset = lRowOffset + 4
             End If
 
-            If Replace(xlsWorkSheet.Cells(lRowOffset + 3, 1).Text, " ", "") <> "計" Then
+            If Replace(xlsWorkSheet.Cells(lRowOffset + 3, 1).Text, " ", "") <> "計" And Replace(xlsWorkSheet.Cells(lRowOffset + 3, 1).Text, " ", "") <> "諸雑費" Then
 
                 Call Array.Clear(l_, 0, l_.Length)
 
