@@ -437,7 +437,7 @@ Public Class SheetImporter
                     End If
 
                     '代価表項目用
-                    For lHinbanCount = lRow + 6 To lRow + 38 Step 3
+                    For lHinbanCount = lRow + 6 To lRow + 39 Step 3
 
                         Select Case .Cells(lHinbanCount + 1, 2).Text
                             Case "＊＊＊合計＊＊＊"
