@@ -399,9 +399,9 @@ Public Class XlsReportImporter
         Do While iRow < lMax
 
             If InStr(objSheet.Cells(iRow, 1).Text, "　　　　　　　　　　　　計") > 0 Then
-                ' Jump to the first row of the next page. For example, row 20 gives Int(20 / 13) *
+                ' Jump to the first row of the next page. For example, row 20 gives Int((20 - 1) / 13) *
                 ' 13 + 14 = 27.
-                iRow = Int(iRow / 13) * 13 + 14
+                iRow = Int((iRow - 1) / 13) * 13 + 14
                 If iRow >= lMax Then Exit Do
             End If
 
@@ -685,9 +685,9 @@ Public Class XlsReportImporter
 
             bTotal = InStr(objSheet.Cells(iRow, 1).Text, "  　　　　　　　　　　　合計") > 0
             If (bTotal) Or (InStr(objSheet.Cells(iRow, 1).Text, "  　　　　　　　　　　　単位当り") > 0) Then
-                ' Jump to the first row of the next page. For example, row 20 gives Int(20 / 13) *
+                ' Jump to the first row of the next page. For example, row 20 gives Int((20 - 1) / 13) *
                 ' 13 + 14 = 27.
-                iRow = Int(iRow / 13) * 13 + 14
+                iRow = Int((iRow - 1) / 13) * 13 + 14
                 Do
                     ' Looks at the first body row of the new page, which is its first row plus 3.
                     ' If that cell in column A is merged, or is itself a total line, the whole
