@@ -81,7 +81,7 @@ Public Class XlsToMdbConverter
         ' Progress is split evenly per worksheet with Int truncation. With 5 sheets and the
         ' counter at 2 the span is 40 to 60; with 3 sheets each slice is 33.
         lMsgStart = Int(100 / xlsBook.Worksheets.Count) * mlCalcSheetCount
-        If mlCalcSheetCount = xlsBook.Worksheets.Count Then
+        If mlCalcSheetCount + 1 = xlsBook.Worksheets.Count Then
             lMsgEnd = 100
         Else
             lMsgEnd = Int(100 / xlsBook.Worksheets.Count) * (mlCalcSheetCount + 1)
@@ -623,7 +623,7 @@ Public Class XlsToMdbConverter
                 sLineData(35) = Trim(ws.Cells(j + 2, 7).Text)
             End If
 
-            If sLineData(24) <> "" Then
+            If sLineData(24) <> "" And Replace(sLineData(24), " ", "") <> "計" And Replace(sLineData(24), " ", "") <> "諸雑費" Then
                 Call SaveDBLineData(genumReport.eDaika1, i, lLineNo, lReportNo, sLineData)
             End If
 
