@@ -269,7 +269,7 @@ Public Class XlsToMdbConverter3
                 'EndOfPage
                 If InStr(.Cells(lRow, 1).Text, "　　　　　　　　　　　　計") > 0 Then
                     '== 次のページ先頭行設定
-                    lRow = Int(lRow / 13) * 13 + 14
+                    lRow = Int((lRow - 1) / 13) * 13 + 14
                     If lRow >= lRowMax Then Exit Do   '<- lRowMax
                 End If
                 'LineStart
