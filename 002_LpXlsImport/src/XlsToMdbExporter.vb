@@ -141,7 +141,7 @@ Public Class XlsToMdbExporter
 
         If sSheetName.Length = 0 Then Exit Function
 
-        If sSheetName.IndexOf("一覧") > 0 Then Exit Function
+        If sSheetName.IndexOf("一覧") > -1 Then Exit Function
 
         ' lSheet also drives the progress bar, which runs from 10 to 90 percent across the
         ' workbook: sheet 3 of 12 shows 10 + Int(3 / 12 * 80) = 30.
@@ -305,10 +305,10 @@ Public Class XlsToMdbExporter
                     If Left(sRowData, 6) = Space(6) Then
                         sData(23) = Trim(sRowData)
                     Else
-                        If Left(sRowData, 4) = Space(iKingaku - 2) Then
+                        If Left(sRowData, 4) = Space(4) Then
                             sData(22) = Trim(sRowData)
                         Else
-                            If Left(sRowData, 2) = Space(iKingaku - 4) Then
+                            If Left(sRowData, 2) = Space(2) Then
                                 sData(21) = Trim(sRowData)
                             Else
                                 If Left(sRowData, 1) <> Space(1) Then
@@ -355,7 +355,7 @@ Public Class XlsToMdbExporter
                     ElseIf sRowData Like "単*号" Then
                         sData(33) = sNukigaku2
                         sData(34) = 9
-                    ElseIf sRowData Like "Ｊ*号" Then
+                    ElseIf sRowData Like "[JＪ]*号" Then
                         sData(33) = sNukigaku2
                         sData(34) = 10
                     End If
@@ -491,11 +491,11 @@ Public Class XlsToMdbExporter
                     Dim s2() As String
                     ' Collapsing runs of spaces lets Split yield one token per word. The second
                     ' token is taken as the unit.
-                    Do While sCellData.IndexOf("  ") > 0
+                    Do While sCellData.IndexOf("  ") > -1
                         sCellData = Replace(sCellData, "  ", " ")
                     Loop
 
-                    s2 = Split(sCellData, " ")
+                    s2 = Split(Trim(sCellData), " ")
 
                     ' ReDim Preserve makes sure s2(1) exists even when the text has only one word;
                     ' in that case it is Nothing.
@@ -571,7 +571,7 @@ Public Class XlsToMdbExporter
                     ElseIf sCellData Like "単*号" Then
                         sData(33) = sNukigaku2
                         sData(34) = 9
-                    ElseIf sCellData Like "Ｊ*号" Then
+                    ElseIf sCellData Like "[JＪ]*号" Then
                         sData(33) = sNukigaku2
                         sData(34) = 10
                     End If
@@ -697,11 +697,11 @@ Public Class XlsToMdbExporter
 
                     sCellData = ThatsNull(.Cells(lRowNo + 2, 7).Text)
                     Dim s2() As String
-                    Do While sCellData.IndexOf("  ") > 0
+                    Do While sCellData.IndexOf("  ") > -1
                         sCellData = Replace(sCellData, "  ", " ")
                     Loop
 
-                    s2 = Split(sCellData, " ")
+                    s2 = Split(Trim(sCellData), " ")
 
                     ReDim Preserve s2(2)
                     sData(26) = s2(1)
@@ -774,7 +774,7 @@ Public Class XlsToMdbExporter
                     ElseIf sCellData Like "単*号" Then
                         sData(33) = sNukigaku2
                         sData(34) = 9
-                    ElseIf sCellData Like "Ｊ*号" Then
+                    ElseIf sCellData Like "[JＪ]*号" Then
                         sData(33) = sNukigaku2
                         sData(34) = 10
                     End If
