@@ -591,7 +591,11 @@ Public Class XlsToMdbImporter
                     For lRowOffset2 = 43 To 215 Step 43
                         For lRowOffset = 7 To 3 + 38 Step 3
                             If xlsSheet.Cells(lSheetRow + lRowOffset2 + lRowOffset, 2).Text = "＊＊＊合計＊＊＊" Then
-                                sText(27) = Format(xlsSheet.Cells(lSheetRow + lRowOffset2 + lRowOffset, 20).Text) '数量
+                                If xlsSheet.Cells(lSheetRow + lRowOffset2 + lRowOffset, 20).Text <> "" Then
+                                    sText(27) = Format(xlsSheet.Cells(lSheetRow + lRowOffset2 + lRowOffset, 20).Text) '数量
+                                Else
+                                    bValUnitIsNull = True
+                                End If
                                 sText(26) = Trim(xlsSheet.Cells(lSheetRow + lRowOffset2 + lRowOffset, 26).Text) '単位
                                 Exit For
                             ElseIf xlsSheet.Cells(lSheetRow + lRowOffset2 + lRowOffset, 2).Text = "＊＊単位当り＊＊" Then
