@@ -461,7 +461,7 @@ Public Class XlsWorker
 						
 						For j = 0 To UBound(nConvertFile)
 							sSheetNames(j) = xlsBook(i).Worksheets(j + 1).Name
-							nConvertFile(j) = 0
+							nConvertFile(j) = CShort(i)
 						Next j
 					End If
 				End If
