@@ -11,7 +11,8 @@ Partial Friend Class clsPdfDef
         ' The loop steps through numeric values, so every value from erepInfo to erepMeisaiTotal
         ' inclusive is visited in ascending order.
         For rep As clsPdfDef.menmReport = clsPdfDef.menmReport.erepInfo To clsPdfDef.menmReport.erepMeisaiTotal
-            Dim vCode As Object = CalcStack(mtJokenValue, rep, clsPdfDef.menmSection.esecReport, clsPdfDef.menmCol.ecolSpecial, "", Nothing, 0D, 0D, 0D, 0D, "", 0D, 0D, 0D, "", 0D, 0D, "", 0D, 0, Nothing)
+            Dim vCode As Object = Nothing
+            vCode = CalcStack(mtJokenValue, rep, clsPdfDef.menmSection.esecReport, clsPdfDef.menmCol.ecolSpecial, "", Nothing, 0D, 0D, 0D, 0D, "", 0D, 0D, 0D, "", 0D, 0D, "", 0D, 0, Nothing)
             ' Nothing means no codes are configured, and that report is left unchanged.
             If Not IsNothing(vCode) Then
                 ' Codes are tab-separated and run left to right, so each adjustment sees the data
