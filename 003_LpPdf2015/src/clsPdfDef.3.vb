@@ -81,7 +81,7 @@ Partial Friend Class clsPdfDef
                     End If
                 Next
                 For i = 0 To drHead.Length - 1
-                    If ThatsNull(drHead(i).Item("Level0")).Length _
+                    If drHead(i).RowState <> DataRowState.Deleted AndAlso ThatsNull(drHead(i).Item("Level0")).Length _
                     + ThatsNull(drHead(i).Item("Level1")).Length _
                     + ThatsNull(drHead(i).Item("Level2")).Length _
                     + ThatsNull(drHead(i).Item("Level3")).Length = 0 Then
