@@ -524,7 +524,7 @@ Partial Friend Class clsPdfDef
 
                                                     End Select
                                                     'NotNull対策
-                                                    If eSec = menmSection.esecHeadCol Then
+                                                    If eSec <> menmSection.esecHeadCol Then
                                                         dr.Item(lLoop1) = "　"
                                                     Else
 
