@@ -22,6 +22,7 @@ Friend Class formInfo
 
 			Case Else
 				' File number 1 is fixed, and the same temp page is overwritten on each call.
+				If sTempDir = "" OrElse Not System.IO.Directory.Exists(sTempDir) Then sTempDir = System.IO.Path.GetTempPath()
 				FileOpen(1, sTempDir & "Info2.Html", OpenMode.Output)
 				PrintLine(1, "<html>" & vbNewLine & _
 							 "<head>" & vbNewLine & _
