@@ -180,7 +180,7 @@ Public Class ClassHandleDatabase
             If (con.State <> ConnectionState.Closed) Then
                 ' Only the owner whose key matches the recorded one closes the connection. Other
                 ' callers' close requests leave it open for the owner.
-                If (mvConnectionCloseKey.Equals(vKey)) Then
+                If (mvConnectionCloseKey IsNot Nothing AndAlso mvConnectionCloseKey.Equals(vKey)) Then
                     con.Close()
                     mvConnectionCloseKey = Nothing
                 End If
@@ -234,10 +234,14 @@ Public Class ClassHandleDatabase
     '最後にコネクションを明示的に解放する("con)
     Public Sub ConnectionDispose()
         If con Is Nothing = False Then
-            ' The forced close also rolls back any pending transaction and drops pending add and
-            ' edit state. After this, con is Nothing and every other member would fail.
-            If con.State <> ConnectionState.Closed Then ConnectionClose("", True)
-            con.Dispose()
+            ' A connection given through SetCon belongs to the caller and is only let go here. An
+            ' own connection gets the forced close, which also rolls back any pending transaction
+            ' and drops pending add and edit state. After this, con is Nothing and every other
+            ' member would fail.
+            If mbNotCloseConnection = False Then
+                If con.State <> ConnectionState.Closed Then ConnectionClose("", True)
+                con.Dispose()
+            End If
             con = Nothing
         End If
     End Sub
@@ -247,7 +251,11 @@ Public Class ClassHandleDatabase
             mOleDbTransaction.Rollback()
             mOleDbTransaction.Dispose()
             mOleDbTransaction = Nothing
-            mbTransactionOpenCon = False
+            ' The flag is kept while the connection is still open, so a commit or rollback of the
+            ' new transaction closes it only if an earlier call opened it.
+            If con.State <> ConnectionState.Open Then
+                mbTransactionOpenCon = False
+            End If
         End If
         If con.State <> ConnectionState.Open Then
             Call ConnectionOpenProc()
@@ -291,18 +299,21 @@ Public Class ClassHandleDatabase
             Call ConnectionOpenProc()
             bOpenCon = True
         End If
-        Using vCommand As OleDbCommand = New OleDbCommand(sQuery, con)
-            vCommand.UpdatedRowSource = UpdateRowSource.OutputParameters
-            ' With a transaction pending on the connection, ADO.NET requires each command to carry
-            ' that transaction, or execution fails.
-            If (mOleDbTransaction Is Nothing = False) Then
-                vCommand.Transaction = mOleDbTransaction
+        Try
+            Using vCommand As OleDbCommand = New OleDbCommand(sQuery, con)
+                vCommand.UpdatedRowSource = UpdateRowSource.OutputParameters
+                ' With a transaction pending on the connection, ADO.NET requires each command to carry
+                ' that transaction, or execution fails.
+                If (mOleDbTransaction Is Nothing = False) Then
+                    vCommand.Transaction = mOleDbTransaction
+                End If
+                vCommand.ExecuteNonQuery()
+            End Using
+        Finally
+            If bOpenCon = True Then
+                con.Close()
             End If
-            vCommand.ExecuteNonQuery()
-        End Using
-        If bOpenCon = True Then
-            con.Close()
-        End If
+        End Try
 
     End Sub
 
@@ -312,14 +323,13 @@ Public Class ClassHandleDatabase
         If (con.State <> ConnectionState.Open) Then
             Call ConnectionOpenProc()
         End If
-        Using pCommand As OleDbCommand = New OleDbCommand
-            pCommand.Connection = con
-            pCommand.CommandText = sQuery
-            If (Not mOleDbTransaction Is Nothing) Then
-                pCommand.Transaction = mOleDbTransaction
-            End If
-            pDataAdapter.SelectCommand = pCommand
-        End Using
+        Dim pCommand As OleDbCommand = New OleDbCommand
+        pCommand.Connection = con
+        pCommand.CommandText = sQuery
+        If (Not mOleDbTransaction Is Nothing) Then
+            pCommand.Transaction = mOleDbTransaction
+        End If
+        pDataAdapter.SelectCommand = pCommand
         ' The connection is left open and handed back through newCon, so closing it is up to the
         ' caller.
         newCon = con
@@ -344,8 +354,8 @@ Public Class ClassHandleDatabase
         End If
 
         Dim decCnt As Integer = 10
-        ' There are up to 10 attempts, and decCnt = -1 marks success. After 10 failures, the table
-        ' is returned with whatever the fills left in it, and no exception reaches the caller.
+        ' There are up to 10 attempts, and decCnt = -1 ends the loop. After 10 failures, or a
+        ' failure while a transaction is active, Nothing is returned.
         While decCnt > 0
             Using pCommand As OleDbCommand = New OleDbCommand()
                 Using pDataAdapter As OleDbDataAdapter = New OleDbDataAdapter()
@@ -368,8 +378,14 @@ Public Class ClassHandleDatabase
                         Call ConnectionOpenProc()
                     Catch ex As Exception
                         decCnt -= 1
-                        con.Close()
-                        Call ConnectionOpenProc()
+                        If (Not mOleDbTransaction Is Nothing) Or decCnt <= 0 Then
+                            pDataTable.Dispose()
+                            pDataTable = Nothing
+                            decCnt = -1
+                        Else
+                            con.Close()
+                            Call ConnectionOpenProc()
+                        End If
                     End Try
                 End Using
             End Using
@@ -379,8 +395,6 @@ Public Class ClassHandleDatabase
             con.Close()
         End If
 
-        If pDataTable.Rows().Count() = 0 Then
-        End If
         Return pDataTable
     End Function
 
@@ -422,20 +436,26 @@ Public Class ClassHandleDatabase
         On Error Resume Next
 
         Dim pReader As OleDbDataReader = Nothing
+        Dim bOpenCon As Boolean
         If con.State <> ConnectionState.Open Then
             Call ConnectionOpenProc()
+            bOpenCon = True
         End If
 
         Using pCommand As OleDbCommand = New OleDbCommand()
             pCommand.Connection = con
             pCommand.CommandText = sQuery
-            pCommand.CommandType = CommandType.TableDirect
+            pCommand.CommandType = CommandType.Text
             If (Not mOleDbTransaction Is Nothing) Then
                 pCommand.Transaction = mOleDbTransaction
             End If
-            ' CloseConnection makes closing the reader close the shared connection, even if it was
-            ' already open for other callers. On error, Nothing is returned.
-            pReader = pCommand.ExecuteReader(CommandBehavior.CloseConnection)
+            ' CloseConnection is used only when this call opened the connection, so a connection
+            ' already open for other callers stays open. On error, Nothing is returned.
+            If bOpenCon Then
+                pReader = pCommand.ExecuteReader(CommandBehavior.CloseConnection)
+            Else
+                pReader = pCommand.ExecuteReader()
+            End If
         End Using
         If Err.Number <> 0 Then Err.Clear()
 
@@ -457,7 +477,7 @@ Public Class ClassHandleDatabase
         Using pCommand As OleDbCommand = New OleDbCommand()
             pCommand.Connection = con
             pCommand.CommandText = sQuery
-            pCommand.CommandType = CommandType.TableDirect
+            pCommand.CommandType = CommandType.Text
             If (Not mOleDbTransaction Is Nothing) Then
                 pCommand.Transaction = mOleDbTransaction
             End If
@@ -509,7 +529,7 @@ Public Class ClassHandleDatabase
         Using pCommand As OleDbCommand = New OleDbCommand()
             pCommand.Connection = con
             pCommand.CommandText = sQuery
-            pCommand.CommandType = CommandType.TableDirect
+            pCommand.CommandType = CommandType.Text
             If (Not mOleDbTransaction Is Nothing) Then
                 pCommand.Transaction = mOleDbTransaction
             End If
@@ -549,7 +569,7 @@ Public Class ClassHandleDatabase
         Using pCommand As OleDbCommand = New OleDbCommand()
             pCommand.Connection = con
             pCommand.CommandText = sQuery
-            pCommand.CommandType = CommandType.TableDirect
+            pCommand.CommandType = CommandType.Text
             If (Not mOleDbTransaction Is Nothing) Then
                 pCommand.Transaction = mOleDbTransaction
             End If
@@ -948,6 +968,7 @@ Public Class ClassHandleDatabase
             End If
 
         Catch ex As Exception
+            Throw
         Finally
             ' Outside a loop, the add objects are always discarded, even when the insert failed.
             If (mbAddLoopBegin = False) Then
@@ -1200,9 +1221,9 @@ Public Class ClassHandleDatabase
             mEditAdapter.Update(mEditTable)
 
         Catch ex As Exception
+            Throw
         Finally
-            ' Teardown runs even when Update fails. The error itself is swallowed, so changes can
-            ' be lost without notice.
+            ' Teardown runs even when Update fails, and the error is raised to the caller.
             vCmdBld.Dispose()
 
             If (Not mOleDbTransaction Is Nothing) Then
