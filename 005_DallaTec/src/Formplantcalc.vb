@@ -43,9 +43,9 @@ Friend Class formPlantCalc
     Private msAutoCalcCondition As String
 	
     ''' <summary>
-    ''' Returns "-1" when no table row is at or below Hc, and "-2" on cancel. Otherwise it returns
-    ''' Nothing: after OK, when no control applies, and after an error. The chosen conditions come
-    ''' back through AutoCalcCondition.
+    ''' Returns "-1" when no table row is at or below Hc or the controls cannot be built, and "-2"
+    ''' on cancel. Otherwise it returns Nothing: after OK, and when no control applies. The chosen
+    ''' conditions come back through AutoCalcCondition.
     ''' </summary>
     Public Function ShowForm(ByVal frmParent As System.Windows.Forms.Form) As String
         On Error GoTo ErrorHandler
@@ -446,6 +446,8 @@ L_NEXT:
         End If
         Exit Function
 ErrorHandler:
+        ' Nothing was chosen, so "-1" makes the caller skip the calculation.
+        Return "-1"
     End Function
 	
 	Private Sub Cmd_OK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Cmd_OK.Click
