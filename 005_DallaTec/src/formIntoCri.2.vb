@@ -68,11 +68,11 @@ Partial Friend Class formIntoCri
 		' Text already in the list leaves it unchanged. New text goes to the top, and the list is
 		' held to 20 entries by dropping the last, oldest one.
 		With cboTemp
-			For nCboIndex = 0 To .Items.Count
+			For nCboIndex = 0 To .Items.Count - 1
 				If VB6.GetItemString(cboTemp, nCboIndex) = cboTemp.Text Then Exit For
 			Next 
 			
-			If nCboIndex > .Items.Count Then
+			If nCboIndex >= .Items.Count Then
 				.Items.Insert(0, cboTemp.Text)
 				If .Items.Count > 20 Then
 					.Items.RemoveAt(.Items.Count - 1)
