@@ -439,7 +439,11 @@ cmdFind_Click_ExitFunc:
             ' After a stop, this trims the preallocated rows to those already written.
             gridFind.Rows.Count = gridFind.Rows.Fixed + nTitleCount + nRecordFind
 
-            lblHelp.Text = "検索結果: " & nRecordFind & " 件"
+            If Err.Number Then
+                lblHelp.Text = "検索中にエラーが発生しました。(" & nRecordFind & " 件まで表示)"
+            Else
+                lblHelp.Text = "検索結果: " & nRecordFind & " 件"
+            End If
 
             lblHelp.Refresh()
 
