@@ -290,6 +290,7 @@ L0:
                     Case 3  'PARA 9
                         sSQL = "SELECT * FROM Cri_Ind WHERE ([ID] MOD 10000=1) AND (MID(StrtCode, 1, 4) >= '9950' AND MID(StrtCode, 1, 4) < '9960') ORDER BY [ID];"
                     Case 8  'PARA 9
+                        sSQL = "SELECT * FROM Cri_Ind WHERE ([ID] MOD 10000=1) AND (MID(StrtCode, 1, 4) >= '9950' AND MID(StrtCode, 1, 4) < '9960') ORDER BY [ID];"
                     Case 4  'PARA 8
                         sSQL = "SELECT * FROM Cri_Ind WHERE ([ID] MOD 10000=1) AND (MID(StrtCode, 1, 4) >= '9850' And MID(StrtCode, 1, 4) < '9900') ORDER BY [ID];"
                 End Select
