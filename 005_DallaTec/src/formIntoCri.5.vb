@@ -158,7 +158,7 @@ ErrorHandler:
             ' A DataTable filter takes no ORDER BY, ISNULL(x) or INSTR: the order is the second argument.
             rowsFind = gdtUsedCri.Select(sSQL, "[Code]")
             If Not rowsFind Is Nothing AndAlso rowsFind.Length > 0 Then
-                .Rows.Count += rowsFind.Length
+                .Rows.Count += Math.Min(rowsFind.Length, 10000)
 
                 nCntStart = .Rows.Fixed
                 nRowsTtl = 0
@@ -302,7 +302,7 @@ ErrorHandler:
 
                 Using tblCri As DataTable = gclsDbCri.DataTable(sSQL)
                     If Not tblCri Is Nothing AndAlso tblCri.Rows.Count > 0 Then
-                        .Rows.Count = tblCri.Rows.Count + .Rows.Fixed
+                        .Rows.Count = Math.Min(tblCri.Rows.Count, 1000) + .Rows.Fixed
                         For iRowNo = 0 To tblCri.Rows.Count - 1
                             ' 10- and 15-character codes share the group colour. Lengths not
                             ' listed get the arrow colour.
