@@ -111,8 +111,8 @@ Partial Friend Class formIntoCri
             ' Each column is never narrower than 33.
             If lWidth < 33 Then lWidth = 33
             Call ToZeroIjou(lWidth)
-            .Cols("NAME").Width = lWidth - 1
-            .Cols("STAND").Width = lWidth - 1
+            .Cols("NAME").Width = lWidth
+            .Cols("STAND").Width = lWidth
         End With
 
         '-----
