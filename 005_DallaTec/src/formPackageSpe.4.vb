@@ -160,6 +160,8 @@ Partial Public Class formPackageSpe
             End If
         Next
 
+        If i >= dtSpe.Rows.Count Then Exit Sub
+
         ' The new code is msValCode followed by DataOrder as five digits, so DataOrder 123 appends
         ' "00123".
         sNewValCode = msValCode & Format(dtSpe.Rows.Item(i).Item("DataOrder"), "00000")
