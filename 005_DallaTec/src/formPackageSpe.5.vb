@@ -436,7 +436,7 @@ Partial Public Class formPackageSpe
             ' the overflow message is chosen instead.
             i = CInt(sValue)
             If i > 100000000 Then sVal = "金額が大きすぎます。"
-            If i < 0 Then sVal = "０以上の値を入力して下さい。"
+            If CDbl(sValue) < 0 Then sVal = "０以上の値を入力して下さい。"
             If Err.Number = 6 Then sVal = "値が大きすぎます。"
             If Len(sVal) = 0 Then
                 ' i is reused as the position of the decimal point, so "12.345" is rejected for
