@@ -163,7 +163,7 @@ Partial Public Class formPackageSpe
                         .Item(i3, "PRICE") = GetNumFormat(s3Kbn(4))
                         .Item(i3, "ANSWERTEXT") = sAnswerText
                         .Item(i3, "TARGETCODE") = sTargetCode
-                        .Item(i3, "ANSWERSTAND") = sAnswerStandCode
+                        .Item(i3, "ANSWERSTAND") = s2(i1)
                         .Item(i3, "NEWSTANDARDCODE") = sNewStandardCode
 
                     End If
@@ -329,8 +329,7 @@ Partial Public Class formPackageSpe
                         If Len(sPrice) = 0 Then
                             If Len(dr.Rows(j)("Code")) = 14 Then
                                 Dim dtwk() As DataRow = dtCriBase.Select("県ID=" & intKenID & " AND 種別ID=" & dr.Rows(j)("種別ID"))
-                                If dtwk IsNot Nothing AndAlso dtwk.Length > 0 AndAlso dtwk(0)("Used") > 0 _
-                                    AndAlso ThatsNullNum(dtwk(0)("Used"), Decimal.Zero) > 0 Then
+                                If dtwk IsNot Nothing AndAlso dtwk.Length > 0 AndAlso ThatsNullNum(dtwk(0)("Used"), Decimal.Zero) > 0 Then
                                     sPrice = ThatsNull(gclsDbCri.ExecuteScalarDecimal("SELECT Price" & ThatsNull(dtwk(0)("Used")) & " FROM Cri_Base WHERE Code = '" & dr.Rows(j)("Code") & "'"))
                                 End If
                                 dtwk = Nothing
@@ -439,7 +438,7 @@ Partial Public Class formPackageSpe
                 End If
 
                 '単価コードが[A-B]指定かを調べる
-                If Len(strDefaultCode(0)) < 4 Or strDefaultCode(1) < 4 Then
+                If Len(strDefaultCode(0)) < 4 Or Len(strDefaultCode(1)) < 4 Then
                     '文字の長さ//コードの範囲の整合性
                     sReturn = "単価コードの範囲が不正な値です。"
                 End If
