@@ -166,9 +166,9 @@ Partial Public Class formPackageSpe
         gsProcName = "formPackageSpe.GetNewCriCode"
 
         s12 = sOldCode
-        ' A fourteen-character code is cut to its ten-character prefix. Any other length,
-        ' including a thirteen-character code issued here, is used whole as the prefix.
-        If Len(s12) = 14 Then
+        ' A fourteen-character code, or a thirteen-character code issued here, is cut to its
+        ' ten-character prefix. Any other length is used whole as the prefix.
+        If Len(s12) = 14 Or Len(s12) = 13 Then
             s12 = Microsoft.VisualBasic.Left(s12, 10)
         End If
         sNewCode = s12
@@ -217,7 +217,7 @@ Partial Public Class formPackageSpe
             End Select
             ' Single quotes are doubled so the code stays inside the SQL string literal.
             nOldPrice = gclsDbCri.ExecuteScalarDecimal("SELECT Price FROM Cri_PackageStand WHERE PStandCode='" & Replace(sOldStandardCode, "'", "''") & "'")
-            sFormula = CalcFormula(sFormula, ThatsNullNum(nOldPrice), ThatsNullNum(s12), mudObjects(nIndex).sUnitText, "")
+            sFormula = CalcFormula(sFormula, ThatsNullNum(nOldPrice), ThatsNullNum(s12), "", mudObjects(nIndex).sUnitText)
             ' Form-wide six-digit counter, e.g. 000041 becomes 000042. When there is no formula
             ' nothing is logged and the last issued value is returned unchanged.
             msNewStandardCode = Format(ThatsNullNum(msNewStandardCode) + 1, "000000")
