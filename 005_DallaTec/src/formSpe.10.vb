@@ -209,9 +209,9 @@ Partial Friend Class formSpe
                 nPos = nPos + nLen
                 nLen = 2000
                 If gsHistory.Length < nPos + nLen Then nLen = gsHistory.Length - nPos
-                ' Chunks after the first are embedded in an SQL literal, so single quotes become
-                ' the full-width ’; the first chunk goes through AddData and keeps them.
-                sHistory = gsHistory.Substring(nPos, nLen).Replace("'", "’")
+                ' Chunks after the first are embedded in an SQL literal, so single quotes are
+                ' doubled; the first chunk goes through AddData and keeps them.
+                sHistory = gsHistory.Substring(nPos, nLen).Replace("'", "''")
                 gclsDbVal.Execute("UPDATE SpeHistory SET History=History & '" & sHistory & "' WHERE Code='" & Replace(gsNewValCode, "'", "''") & "';")
             Loop
         End If
