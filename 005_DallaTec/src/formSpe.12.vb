@@ -165,7 +165,7 @@ Partial Friend Class formSpe
                                     ' Price<n>, where n is the Used rate stored for this region
                                     ' and kind.
                                     tmpCri = dtTmpRow.Select("県ID=" & iKenId & " AND 種別ID=" & dtPriceRow.Rows(Z).Item("種別ID"))
-                                    If Not tmpCri Is Nothing AndAlso tmpCri.Length > 0 AndAlso tmpCri(0).Item("Used") > 0 Then
+                                    If Not tmpCri Is Nothing AndAlso tmpCri.Length > 0 AndAlso ThatsNullNum(tmpCri(0).Item("Used"), 0) > 0 Then
                                         If ThatsNullNum(tmpCri(0).Item("Used"), 0) > 0 Then '県別単価の使用レートを選んでいれば、県別単価の同じレートラインの価格を取得
                                             sPrice = ThatsNull(gclsDbCri.ExecuteScalarDecimal("SELECT Price" & ThatsNull(tmpCri(0).Item("Used")) & " FROM Cri_Base WHERE Code = '" & dtPriceRow.Rows(Z).Item("Code") & "'"))
                                         End If
