@@ -70,6 +70,9 @@ Partial Friend Class formSpe
                                 ePropertyArr(3) = genmProperty.eCUnit
                                 ePropertyArr(4) = genmProperty.eCPrice
                                 ePropertyArr(5) = eProperty
+                            Else
+                                nPointer = 0
+                                ePropertyArr(0) = eProperty
                             End If
                         Case Else
                             nPointer = 0
@@ -299,7 +302,7 @@ Partial Friend Class formSpe
         For nCtrOne = 1 To mnAlready
 
             nControl = mcCtr(nCtrOne, genmProperty.eControl)(0)
-            If Not (nControl = genmControl.eValInfo) And Not (nControl = genmControl.eValContent) Then
+            If Not (nControl = genmControl.eValInfo) And Not (nControl = genmControl.eValContent) And Not (nControl = genmControl.eForm) Then
 
                 bLblTate = False
                 ' The running per-kind count turns the row into the index of its control array.
@@ -422,7 +425,8 @@ Partial Friend Class formSpe
                                     fra(nCounterKind(2)).Top = fra(nCounterKind(2)).Top + nHeight
                                     nFraFlag = 1
                                 Else
-                                    Exit For
+                                    nHeight = 0
+                                    nFraFlag = 1
                                 End If
                             Case genmControl.eCboList
                                 cboList.Item(nCounterKind(3)).Top = cboList.Item(nCounterKind(3)).Top + nHeight
