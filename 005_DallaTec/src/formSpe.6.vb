@@ -162,6 +162,8 @@ Partial Friend Class formSpe
 		
 ErrorHandler: 
 		MsgBox(Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, gsProcName & " : ERROR : " & VB6.Format(Err.Number, "00000"))
+		mbEventPass = False
+		Call gClsSpe.G_ProgressProc(gsSpeCode, "")
 	End Sub
 	
 	''' <summary>
