@@ -33,9 +33,9 @@ Partial Friend Class formSpe
             nP1 = nP1 + 1
         Loop
 
+        mdlSpe.frmSpecials(nP).Close()
+        mdlSpe.frmSpecials(nP).Dispose()
         mdlSpe.frmSpecials(nP) = mdlSpe.frmSpecials(mdlSpe.gnSpeCount)
-        mdlSpe.frmSpecials(mdlSpe.gnSpeCount).Close()
-        mdlSpe.frmSpecials(mdlSpe.gnSpeCount).Dispose()
         mdlSpe.frmSpecials(mdlSpe.gnSpeCount) = Nothing
         ' frmSpecials is used from index 1 to gnSpeCount, so the count and the array bound shrink
         ' together.
@@ -191,11 +191,10 @@ Partial Friend Class formSpe
             ' so the result is "0000122500". Only the low 6 integer digits are kept.
             dwBuf = sNum
             nInt = Int(dwBuf)
-            dwBuf = dwBuf - nInt
 
             sInt = "000000" & CStr(nInt)
             sInt = VB.Right(sInt, 6)
-            sDec = (dwBuf * 1000) & "0000"
+            sDec = VB6.Format(Int((CDec(sNum) - nInt) * 1000), "000") & "0000"
             sDec = VB.Left(sDec, 4)
 
             sBuf = sInt & sDec
