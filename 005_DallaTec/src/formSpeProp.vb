@@ -32,7 +32,7 @@ Partial Friend Class formSpe
         fra.Enabled = bEnabled
 
         '子要素を有効化
-        For Each obj In Me.Controls
+        For Each obj In fra.Controls
             '「枠」自身は飛ばす
             If obj Is picScrollBase Or obj Is picScrollData Or obj Is fra Then
                 GoTo OBJ_CONTINUE
