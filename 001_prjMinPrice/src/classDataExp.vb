@@ -702,10 +702,9 @@ Public Class classDataExp
             CurrentPos = mlCurrentPos
         End Get
         Set(ByVal Value As Integer)
-            ' The check applies to the existing position, not to Value. Any Value is accepted
-            ' while the current position is valid. The assignment is ignored when the list is
-            ' empty or the position is already past the end.
-            If CheckCurrentPotion() Then
+            ' Any Value is accepted while the current position is valid, and a valid index is
+            ' accepted from any position. Otherwise the assignment is ignored.
+            If CheckCurrentPotion() OrElse (Value >= 0 AndAlso Value < mlExpCount) Then
                 mlCurrentPos = Value
             End If
         End Set

@@ -259,8 +259,8 @@ Partial Public Class classDataHead
 
 
 	''' <summary>
-	''' The setter stores a new position only when CheckCurrentPotion returns True; otherwise the
-	''' assignment is dropped without an error. Value itself is not passed to that check.
+	''' The setter stores a new position when CheckCurrentPotion returns True or Value is a valid
+	''' index; otherwise the assignment is dropped without an error.
 	''' </summary>
 	Public Property CurrentPos() As Long
 		Get
@@ -273,7 +273,7 @@ Partial Public Class classDataHead
 			' INPUT データポインタ
 			' RETURN なし
 			' データポインタを更新する
-			If Me.CheckCurrentPotion = True Then mlCurrentPos = Value
+			If Me.CheckCurrentPotion = True OrElse (Value >= 0 AndAlso Value < dtHead.Rows.Count) Then mlCurrentPos = Value
 		End Set
 	End Property
 
