@@ -38,7 +38,7 @@ Partial Friend Class ClassExp国交省等
         With mtExpPer(nMit)
             Select Case mtExpCalcMode(nMit).一般管理費
                 Case genumExpCalcMode.eFixedPrice
-                    Select Case mtExpPrice(nMit).工事原価
+                    Select Case mtTargetPrice(nMit).工事原価
                         Case Is > 0D
                             ' With a fixed amount, the rate is derived back from that amount,
                             ' rounded up to 2 decimals.
