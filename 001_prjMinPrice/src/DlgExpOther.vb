@@ -452,9 +452,9 @@ Friend Class DlgExpOther
         Me.Width = (cmdCancel.Left + cmdCancel.Width) + 12
         Me.Height = (cmdCancel.Top + cmdCancel.Height) + gTitleHeight + 6
 
-        ' The form is centred using only the size of the working area.
-        Me.Left = (System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2
-        Me.Top = (System.Windows.Forms.Screen.GetWorkingArea(Me).Height - Me.Height) / 2
+        ' The form is centred in the working area of its screen.
+        Me.Left = System.Windows.Forms.Screen.GetWorkingArea(Me).Left + (System.Windows.Forms.Screen.GetWorkingArea(Me).Width - Me.Width) / 2
+        Me.Top = System.Windows.Forms.Screen.GetWorkingArea(Me).Top + (System.Windows.Forms.Screen.GetWorkingArea(Me).Height - Me.Height) / 2
 
         If Err.Number Then
             Err.Clear()

@@ -1884,7 +1884,7 @@ L1:
         If gRatei <> 1 Then
             'DPI設定なら開いていた画面サイズにする
             frmTarget.Width = CInt(CDec(frmTarget.Width) * gRatei)
-            frmTarget.Left = CInt((Screen.GetWorkingArea(frmTarget).Width - frmTarget.Width) / 2)
+            frmTarget.Left = CInt(Screen.GetWorkingArea(frmTarget).Left + (Screen.GetWorkingArea(frmTarget).Width - frmTarget.Width) / 2)
             ResizeControlAuto2(frmTarget, gRatei)
             ResizeControlDpiAuto = True
         Else
