@@ -204,7 +204,7 @@ ErrorGoto:
         End If
 
         dlgFileOpen.Close()
-        dlgFileOpen = Nothing
+        dlgFileOpen.Dispose()
 
         If Err.Number <> 0 Then
             Err.Clear()
