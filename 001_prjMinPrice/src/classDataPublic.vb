@@ -612,9 +612,9 @@ Public Class classDataPublic
     End Sub
 #End Region
     ''' <summary>
-    ''' Writes clsPublic.csv to the desktop, replacing any earlier file. Values are written without
-    ''' quoting, so a comma or line break inside a string shifts the columns. Every line ends with a
-    ''' trailing comma.
+    ''' Writes clsPublic.csv to the desktop, replacing any earlier file. A string holding a comma or
+    ''' a double quote is quoted; a line break inside a string still splits the row. Every line ends
+    ''' with a trailing comma.
     ''' </summary>
     Public Sub SaveFile()
         Dim sFilePath As String
@@ -647,16 +647,16 @@ Public Class classDataPublic
             sData = ""
             sData = sData & mtPublic(lP).ID & "," 'データの切れ目にカンマ
             sData = sData & mtPublic(lP).Result & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr1 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr2 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr3 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr4 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr5 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr6 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr7 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr8 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr9 & "," 'データの切れ目にカンマ
-            sData = sData & mtPublic(lP).LclStr10 & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr1) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr2) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr3) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr4) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr5) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr6) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr7) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr8) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr9) & "," 'データの切れ目にカンマ
+            sData = sData & CsvField(mtPublic(lP).LclStr10) & "," 'データの切れ目にカンマ
             sData = sData & vbCrLf '改行
             My.Computer.FileSystem.WriteAllText(sFilePath, sData, True)
         Next

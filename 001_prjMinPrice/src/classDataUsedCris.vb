@@ -1856,8 +1856,8 @@ Public Class classDataUsedCris
 
     ''' <summary>
     ''' Writes the whole list to clsUsedCri.csv on the current user's desktop, replacing any earlier
-    ''' file of that name. Values are joined as they stand, without quotes, so a comma or line break
-    ''' inside a text field shifts the later columns. Flags are written as the text True or False,
+    ''' file of that name. A text field holding a comma or a double quote is quoted; a line break
+    ''' inside a text field still splits the row. Flags are written as the text True or False,
     ''' not as enumChkBool numbers. Decimal values use the number format of the current culture.
     ''' </summary>
     Public Sub SaveFile()
@@ -1936,10 +1936,10 @@ Public Class classDataUsedCris
 
             sLine = sLine & mclsUsedCris(i).Code & ","
             sLine = sLine & mclsUsedCris(i).HC & ","
-            sLine = sLine & mclsUsedCris(i).Name & ","
-            sLine = sLine & mclsUsedCris(i).Stand & ","
-            sLine = sLine & mclsUsedCris(i).Stand2 & ","
-            sLine = sLine & mclsUsedCris(i).Unit & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Name) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Stand) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Stand2) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Unit) & ","
             sLine = sLine & mclsUsedCris(i).UsedPrice1 & ","
             sLine = sLine & mclsUsedCris(i).UsedPrice2 & ","
             sLine = sLine & mclsUsedCris(i).UsedPrice3 & ","
@@ -1964,20 +1964,20 @@ Public Class classDataUsedCris
             sLine = sLine & mclsUsedCris(i).KUsedPrice3 & ","
             sLine = sLine & mclsUsedCris(i).KUsedPrice4 & ","
             sLine = sLine & mclsUsedCris(i).RoumuHosei & ","
-            sLine = sLine & mclsUsedCris(i).Outline1 & ","
-            sLine = sLine & mclsUsedCris(i).Outline2 & ","
-            sLine = sLine & mclsUsedCris(i).Outline3 & ","
-            sLine = sLine & mclsUsedCris(i).Outline4 & ","
-            sLine = sLine & mclsUsedCris(i).Outline5 & ","
-            sLine = sLine & mclsUsedCris(i).Outline6 & ","
-            sLine = sLine & mclsUsedCris(i).Outline7 & ","
-            sLine = sLine & mclsUsedCris(i).Outline8 & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline1) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline2) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline3) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline4) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline5) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline6) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline7) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline8) & ","
             sLine = sLine & mclsUsedCris(i).ChangeCode & ","
             sLine = sLine & mclsUsedCris(i).CriKind & ","
-            sLine = sLine & mclsUsedCris(i).AreaName1 & ","
-            sLine = sLine & mclsUsedCris(i).AreaName2 & ","
-            sLine = sLine & mclsUsedCris(i).AreaName3 & ","
-            sLine = sLine & mclsUsedCris(i).AreaName4 & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName1) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName2) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName3) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName4) & ","
             sLine = sLine & mclsUsedCris(i).CheckFactory & ","
             sLine = sLine & mclsUsedCris(i).CheckProvide & ","
             sLine = sLine & mclsUsedCris(i).CheckSyobun & ","
