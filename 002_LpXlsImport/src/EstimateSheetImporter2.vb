@@ -111,9 +111,9 @@ Public Class EstimateSheetImporter2
         LineNo = 1
         sY = 1
 
-        ' If the heading is never found, sY ends at EndY, the next loop does not run and nothing
+        ' If the heading is never found, sY ends past EndY, the next loop does not run and nothing
         ' is stored.
-        Do While sY < EndY
+        Do While sY <= EndY
             If xlsSheet.Cells(sY, 1).Text = "費目・工種・施工名称など" Then
                 sY = sY + 1
                 Exit Do
@@ -121,7 +121,7 @@ Public Class EstimateSheetImporter2
             sY = sY + 1
         Loop
 
-        Do While sY < EndY
+        Do While sY <= EndY
 
             If xlsSheet.Cells(sY, 1).Text = "直接工事費" Then
                 Exit Do

@@ -125,14 +125,14 @@ Public Class XlsBreakdownImporter
 
     lLineCnt = 1 '  更新行番号
     lPageNo = 1  'ページ番号
-    ' Breakdown rows start at row 4. The loop stops before the last used row.
+    ' Breakdown rows start at row 4. The loop reads through the last used row.
     iRow = 4
     bData = True
     bTokiFirst = True
     iLineNo = 1
 
     '内訳表行を検索する
-    While iRow < lTotalRow
+    While iRow <= lTotalRow
 
       ' The direct cost total row stops reading. The main cost row is skipped, but reading resumes
       ' on the row after it.
