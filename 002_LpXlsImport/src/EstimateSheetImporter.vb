@@ -111,7 +111,7 @@ Public Class EstimateSheetImporter
 
         '現在のシートの進行率算出(現在処理シートカウント / 全体シート数)
         lStart = VB.Int(100 / xlsBook.Worksheets.Count) * mlCalcSheetCount
-        If mlCalcSheetCount = xlsBook.Worksheets.Count Then
+        If mlCalcSheetCount + 1 = xlsBook.Worksheets.Count Then
             i = 100
         Else
             i = VB.Int(100 / xlsBook.Worksheets.Count) * (mlCalcSheetCount + 1)
@@ -233,9 +233,7 @@ Public Class EstimateSheetImporter
                     saData(33) = sWork
                     saData(34) = CStr(6)
                 ElseIf sWork Like "第*号代価表参照" Then
-                    sWork = VB.Replace(sWork, "-", "")
-                    sWork = GetNumInText(sWork)
-                    saData(33) = sWork
+                    saData(33) = GetDaikaNum(VB.Mid(sWork, 2, InStr(sWork, "号") - 2))
                     saData(34) = CStr(7)
                 End If
                 saData(35) = ""
@@ -644,6 +642,21 @@ Public Class EstimateSheetImporter
         '.........................クリア
         If VB.Err.Number <> 0 Then VB.Err.Clear()
     End Function
+    ' The base-1000 number of a 代価表, as its page header and the breakdown references compute it.
+    ' For example, "1-A-3" gives 1100003.
+    Private Function GetDaikaNum(ByVal sText As String) As Integer
+        Dim work() As String = VB.Split(sText, "-")
+        Dim xIdx As Integer = 0
+        For p As Integer = UBound(work) To 0 Step -1
+            If IsNumeric(work(p)) Then
+                xIdx = xIdx + (ThatsNullNum(work(p), 0)) * (1000 ^ Math.Abs(p - UBound(work)))
+            Else
+                xIdx = xIdx + (Asc(UCase(work(p))) - Asc("A") + 100) * (1000 ^ Math.Abs(p - UBound(work)))
+            End If
+        Next
+        Return xIdx
+    End Function
+
     Private Sub Class_Initialize_Renamed()
         mlCalcSheetCount = 0
     End Sub
