@@ -93,7 +93,7 @@ ENDSUB:
 
     sHead = sOldCode
 
-    If Len(sHead) = 14 Then
+    If Len(sHead) = 14 Or Len(sHead) = 13 Then
       sHead = Strings.Left(sHead, 10)
     End If
     sMax = sHead
@@ -420,7 +420,7 @@ ENDSUB:
       If i > 100000000 Then
         sErr = "金額が大きすぎます。"
       End If
-      If i < 0 Then
+      If CDbl(sValue) < 0 Then
         sErr = "０以上の値を入力して下さい。"
       End If
       ' Error 6 is an overflow from CInt on a value too large for an Integer.
