@@ -97,14 +97,32 @@ Public Class ExcelFormatTests
 		s(7, 6) = vbLf & "施工　第1号表" & vbLf & "備考"
 		s(9, 1) = "   直接工事費計"
 		s(10, 1) = "以上"
+		' 明細書, pages of 13 rows: table 1's 計 falls on its page's last row (13), table 2 starts page 2 (row 14).
+		Dim m As New Sheet("明細書")
+		m(1, 1) = "明細　第1号"
+		m(1, 3) = "掘削 100 m3当り"
+		m(4, 1) = "         バックホウ"
+		m(4, 2) = 2
+		m(4, 3) = "h"
+		m(13, 1) = "　　　　　　　　　　　　計"
+		m(14, 1) = "明細　第2号"
+		m(14, 3) = "運搬 10 m3当り"
+		m(17, 1) = "         ダンプ"
+		m(17, 2) = 1
+		m(17, 3) = "h"
+		m(26, 1) = "　　　　　　　　　　　　計"
 		Dim book As String = BookPath("9170001\工事実施設計書.xlsx")
-		WriteXlsx(book, s)
+		WriteXlsx(book, s, m)
 		AssertRows({
 			"4 1 1 1 | BodyDelimiter=1 Level0=道路改良",
 			"4 1 1 2 | Level1=土工",
 			"4 1 1 3 | Level3=掘削工",
 			"4 1 1 4 | hName=掘削 hStand=土砂/ hUnit=m3 Quantity1=100 Outline1=備考 UserCode=1 UserCodeType=6",
 			"5 -1 -1 -1 | Level3=UserCodeFormat hName=明細 第,号表",
+			"5 1 2 0 | hName=掘削 hUnit=m3 Quantity1=100 UserCode=1 UserCodeType=5",
+			"5 1 2 1 | hName=バックホウ hUnit=h Quantity1=2",
+			"5 2 3 0 | hName=運搬 hUnit=m3 Quantity1=10 UserCode=2 UserCodeType=5",
+			"5 2 3 1 | hName=ダンプ hUnit=h Quantity1=1",
 			"6 -1 -1 -1 | Level3=UserCodeFormat hName=施工 第,号表"},
 			Import(book, "9170001_石川県 土木関連_工事実施設計書(本工事費内訳表)"))
 	End Sub
@@ -227,12 +245,22 @@ Public Class ExcelFormatTests
 		s(14, 29) = "m3"
 		s(14, 23) = 100
 		s(15, 1) = "＊直接工事費＊"
+		' A full 代価表 page (rows 44 to 86): its header, then twelve items three rows apart from row 50.
+		s(45, 16) = "掘削"
+		s(46, 3) = "第1号代価表"
+		For i As Integer = 0 To 11
+			s(50 + 3 * i, 2) = "作業員" & (i + 1)
+			s(51 + 3 * i, 20) = 1
+			s(51 + 3 * i, 26) = "人"
+		Next
 		Dim book As String = BookPath("9271405\金抜き設計書.xlsx")
 		WriteXlsx(book, s)
 		AssertRows({
 			"4 0 1 1 | Level0=道路改良 hUnit=式 Quantity1=1",
 			"4 0 1 2 | hName=掘削 hStand=土砂/ hUnit=m3 Quantity1=100",
-			"6 -1 -1 -1 | Level3=UserCodeFormat hName=第,号代価表"},
+			"6 -1 -1 -1 | Level3=UserCodeFormat hName=第,号代価表",
+			"6 1 2 0 | hName=掘削 hStand=/ hUnit=式 Quantity1=1 UserCode=1 UserCodeType=6"}.Concat(
+			Enumerable.Range(1, 12).Select(Function(i) "6 1 2 " & i & " | hName=作業員" & i & " hStand=/ hUnit=人 Quantity1=1")).ToArray(),
 			Import(book, "9271405_堺市 土木関連_設計書(金抜き設計書)"))
 	End Sub
 
