@@ -1,6 +1,6 @@
 ' Stand-in for System.Data.OleDb.OleDbCommand, OleDbParameter, OleDbParameterCollection and OleDbType with the Jet
 ' provider: the Jet SQL is translated (JetSql) and run on the connection's SQLite database. Parameters are bound by
-' position, as Jet binds them. A command marked TableDirect whose text is a SELECT runs as that SELECT.
+' position, as Jet binds them.
 Option Strict On
 
 Imports System.Collections
@@ -114,12 +114,8 @@ Namespace Global.System.Data.OleDb
 			If mConnection Is Nothing OrElse mConnection.State <> ConnectionState.Open Then
 				Throw New InvalidOperationException("The command requires an open and available Connection. The connection's current state is closed.")
 			End If
-			Dim text As String = msCommandText
-			If mCommandType = CommandType.TableDirect AndAlso Not text.TrimStart().StartsWith("SELECT", StringComparison.OrdinalIgnoreCase) Then
-				text = "SELECT * FROM [" & text.Trim() & "]"
-			End If
 			Dim count As Integer
-			Dim sql As String = JetSql.Translate(text, count)
+			Dim sql As String = JetSql.Translate(msCommandText, count)
 			Dim c As New SqliteCommand(sql, mConnection.Inner)
 			If mTransaction IsNot Nothing AndAlso mTransaction.Inner IsNot Nothing Then c.Transaction = mTransaction.Inner
 			c.CommandTimeout = CommandTimeout
