@@ -120,4 +120,11 @@ Friend Class Host
         Return db.DataTable(sSql).Rows
     End Function
 
+    ''' <summary>渡すデータベースを書き換える（例にない行を試すとき）。</summary>
+    Sub Execute(ByVal sDb As String, ByVal sSql As String)
+        Dim db As New ClassHandleDatabase
+        db.ConnectionPath = IO.Path.Combine(Dir, sDb & ".mdb")
+        db.Execute(sSql)
+    End Sub
+
 End Class

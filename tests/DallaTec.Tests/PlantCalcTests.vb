@@ -41,4 +41,16 @@ Public Class PlantCalcTests
         Assert.Equal(0, host.Rows("LpVal", "SELECT Code FROM Val010 WHERE LENGTH(Code)=35").Count)
     End Sub
 
+    <Fact>
+    Sub PlantTableError_ReturnsMinus1AndWritesNothing()
+        Dim host As New H
+        ' 施工規模の見出しに [ ] がないと、画面の部品を作るところで誤りになる
+        host.Execute("LpVal", "UPDATE PlantTable SET Disp='施工規模' WHERE Kind='0210' AND Code='S1'")
+        Dim nVals As Integer = host.Rows("LpVal", "SELECT Code FROM Val010").Count
+        Dim sCode As String = host.ShowForm("90210", VAL, "")
+
+        Assert.Equal("-1", sCode)
+        Assert.Equal(nVals, host.Rows("LpVal", "SELECT Code FROM Val010").Count)
+    End Sub
+
 End Class

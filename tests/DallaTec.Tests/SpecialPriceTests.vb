@@ -86,6 +86,14 @@ Public Class SpecialPriceTests
     End Sub
 
     <Fact>
+    Sub AutoCalculation_CodesTheFractionInThreeDigits()
+        Dim sCode As String = New H().ShowForm(SPE, VAL, "植栽;GC1001230;SM1000000;")
+
+        ' 延長 12.3 → 整数 6 桁 000012 + 小数 3 桁 300 + 0
+        Assert.StartsWith(VAL & SPE & "000012" & "3000", sCode)
+    End Sub
+
+    <Fact>
     Sub CommandButton_OpensTheChildSheetAndCopiesItsAnswersBack()
         Dim host As New H
         Dim sHip As String = ""
