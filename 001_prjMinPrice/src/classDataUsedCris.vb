@@ -1286,16 +1286,16 @@ Public Class classDataUsedCris
     End Property
 
     ''' <summary>
-    ''' Setting is ignored while the cursor is off the list, including on an empty list. The new
-    ''' value itself is not range-checked, so pass 0 to Count - 1, or the properties return
-    ''' defaults.
+    ''' Setting is ignored while both the cursor and the new value are off the list, including on
+    ''' an empty list. When the cursor is on the list, the new value itself is not range-checked,
+    ''' so pass 0 to Count - 1, or the properties return defaults.
     ''' </summary>
     Public Property CurrentPos() As Integer
         Get
             CurrentPos = mlCurrentPos
         End Get
         Set(ByVal Vaule As Integer)
-            If CheckCurrentPotion() Then
+            If CheckCurrentPotion() OrElse (Vaule >= 0 AndAlso Vaule < mlUsedCriCount) Then
                 mlCurrentPos = Vaule
             End If
         End Set
@@ -1486,9 +1486,10 @@ Public Class classDataUsedCris
                 ReDim Preserve mclsUsedCris(mlUsedCriCount - 1)
             Else
                 mlUsedCriCount = 0
-                ' Without Preserve, the array is re-created with a single empty (Nothing) slot,
-                ' unlike Clear, which puts a blank item there.
+                ' Without Preserve, the array is re-created with a single slot, and a blank item
+                ' is put there as Clear does.
                 ReDim mclsUsedCris(0)
+                mclsUsedCris(0) = New classDataUsedCri
             End If
         End If
 
@@ -1855,8 +1856,8 @@ Public Class classDataUsedCris
 
     ''' <summary>
     ''' Writes the whole list to clsUsedCri.csv on the current user's desktop, replacing any earlier
-    ''' file of that name. Values are joined as they stand, without quotes, so a comma or line break
-    ''' inside a text field shifts the later columns. Flags are written as the text True or False,
+    ''' file of that name. A text field holding a comma or a double quote is quoted; a line break
+    ''' inside a text field still splits the row. Flags are written as the text True or False,
     ''' not as enumChkBool numbers. Decimal values use the number format of the current culture.
     ''' </summary>
     Public Sub SaveFile()
@@ -1935,10 +1936,10 @@ Public Class classDataUsedCris
 
             sLine = sLine & mclsUsedCris(i).Code & ","
             sLine = sLine & mclsUsedCris(i).HC & ","
-            sLine = sLine & mclsUsedCris(i).Name & ","
-            sLine = sLine & mclsUsedCris(i).Stand & ","
-            sLine = sLine & mclsUsedCris(i).Stand2 & ","
-            sLine = sLine & mclsUsedCris(i).Unit & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Name) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Stand) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Stand2) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Unit) & ","
             sLine = sLine & mclsUsedCris(i).UsedPrice1 & ","
             sLine = sLine & mclsUsedCris(i).UsedPrice2 & ","
             sLine = sLine & mclsUsedCris(i).UsedPrice3 & ","
@@ -1963,20 +1964,20 @@ Public Class classDataUsedCris
             sLine = sLine & mclsUsedCris(i).KUsedPrice3 & ","
             sLine = sLine & mclsUsedCris(i).KUsedPrice4 & ","
             sLine = sLine & mclsUsedCris(i).RoumuHosei & ","
-            sLine = sLine & mclsUsedCris(i).Outline1 & ","
-            sLine = sLine & mclsUsedCris(i).Outline2 & ","
-            sLine = sLine & mclsUsedCris(i).Outline3 & ","
-            sLine = sLine & mclsUsedCris(i).Outline4 & ","
-            sLine = sLine & mclsUsedCris(i).Outline5 & ","
-            sLine = sLine & mclsUsedCris(i).Outline6 & ","
-            sLine = sLine & mclsUsedCris(i).Outline7 & ","
-            sLine = sLine & mclsUsedCris(i).Outline8 & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline1) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline2) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline3) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline4) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline5) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline6) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline7) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).Outline8) & ","
             sLine = sLine & mclsUsedCris(i).ChangeCode & ","
             sLine = sLine & mclsUsedCris(i).CriKind & ","
-            sLine = sLine & mclsUsedCris(i).AreaName1 & ","
-            sLine = sLine & mclsUsedCris(i).AreaName2 & ","
-            sLine = sLine & mclsUsedCris(i).AreaName3 & ","
-            sLine = sLine & mclsUsedCris(i).AreaName4 & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName1) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName2) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName3) & ","
+            sLine = sLine & CsvField(mclsUsedCris(i).AreaName4) & ","
             sLine = sLine & mclsUsedCris(i).CheckFactory & ","
             sLine = sLine & mclsUsedCris(i).CheckProvide & ","
             sLine = sLine & mclsUsedCris(i).CheckSyobun & ","
@@ -2160,10 +2161,9 @@ Public Class classDataUsedCris
             Next nIndex
         Else
             For nIndex = 1 To Me.mlUsedCriCount - dt.Rows.Count
-                ' Delete with no argument removes the item at the cursor, not the last one. Which
-                ' slots are kept matters little, because the listed fields of every kept slot are
-                ' overwritten below.
-                Me.Delete()
+                ' Each pass removes the last item. Which slots are kept matters little, because
+                ' the listed fields of every kept slot are overwritten below.
+                Me.Delete(Me.mlUsedCriCount - 1)
             Next nIndex
         End If
 

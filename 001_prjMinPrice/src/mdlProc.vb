@@ -664,7 +664,7 @@ L0:
         sFNm = Replace(sFNm, ">", "＞")
         sFNm = Replace(sFNm, "|", "｜")
         sFNm = Replace(sFNm, "!", "！")
-        sFNm = Replace(sFNm, "$", "＆")
+        sFNm = Replace(sFNm, "$", "＄")
         sFNm = Replace(sFNm, "%", "％")
         sFNm = Replace(sFNm, "#", "＃")
         ' CRLF is replaced before CR and LF alone, so a CRLF pair turns into one space rather than
@@ -950,5 +950,16 @@ L0:
         End If
     End Function
 
+
+    ''' <summary>
+    ''' カンマまたはダブルクォートを含む値をCSV用に囲む
+    ''' </summary>
+    Public Function CsvField(ByVal value As Object) As String
+        Dim s As String = Convert.ToString(value)
+        If s.Contains(",") OrElse s.Contains("""") Then
+            s = """" & s.Replace("""", """""") & """"
+        End If
+        Return s
+    End Function
 
 End Module
