@@ -499,7 +499,7 @@ Module mdlSpe
             sSpeCode = Mid(sValCode, gnCodeKeta保存代価表, gnCodeKeta保存単価)
         End If
         If Len(sSpeCode) = 0 AndAlso Len(sHistory) <> 0 Then
-            ' A history string holds the special code from position 19 and the unit-price code
+            ' A history string holds the special code from position 13 and the unit-price code
             ' from position 38.
             sSpeCode = Mid(sHistory, gnCodeKeta自動保存, gnCodeKeta保存単価)
         End If
