@@ -10,9 +10,16 @@ Public Class UnitPricePickerTests
     Private Const VAL As String = "01000000000000001"
 
     ''' <summary>特殊代価の単価グリッドの 1 行目をダブルクリックする手順（単価ウィンドウが閉じるまで戻らない）。</summary>
-    Private Shared Function OpenPicker() As H.Step
-        Return H.Wait(Function() H.Sheet(1) IsNot Nothing, Sub() DoubleClick(H.Ctl(Of C1FlexGrid)(H.Sheet(1), 8), 1))
+    Private Function OpenPicker() As H.Step
+        Return H.Wait(Function() H.Sheet(1) IsNot Nothing,
+                      Sub()
+                          DoubleClick(H.Ctl(Of C1FlexGrid)(H.Sheet(1), 8), 1)
+                          mbPicked = True
+                      End Sub)
     End Function
+
+    ''' <summary>OpenPicker のダブルクリックが戻った（単価ウィンドウの ShowDialog から戻り、選んだ単価がグリッドに書かれた）。</summary>
+    Private mbPicked As Boolean
 
     Private Shared Function Picker() As Form
         Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "formIntoCri")
@@ -22,9 +29,13 @@ Public Class UnitPricePickerTests
         Return String.Join(",", Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Where(Function(r) grid.Rows(r).Visible AndAlso Len(grid(r, "CODE")) > 0).Select(Function(r) grid(r, "CODE") & ":" & grid(r, "PRICE")))
     End Function
 
-    ''' <summary>単価ウィンドウの OK の後、特殊代価の OK を押す手順。グリッドの 1 行目を読んでおく。</summary>
-    Private Shared Function SheetOK(ByVal got As Dictionary(Of String, String)) As H.Step
-        Return H.Wait(Function() Picker() Is Nothing AndAlso H.Sheet(1) IsNot Nothing,
+    ''' <summary>
+    ''' 単価ウィンドウの OK の後、特殊代価の OK を押す手順。グリッドの 1 行目を読んでおく。
+    ''' Mono は OK の FormClosed で単価ウィンドウを OpenForms から外すが、その ShowDialog はまだメッセージを回していて、
+    ''' 特殊代価がグリッドに書くのは ShowDialog から戻った後。だから Picker() Is Nothing ではなく、ダブルクリックが戻るのを待つ。
+    ''' </summary>
+    Private Function SheetOK(ByVal got As Dictionary(Of String, String)) As H.Step
+        Return H.Wait(Function() mbPicked AndAlso H.Sheet(1) IsNot Nothing,
                       Sub()
                           Dim grid As C1FlexGrid = H.Ctl(Of C1FlexGrid)(H.Sheet(1), 8)
                           got("grid") = grid(1, "CODE") & ":" & grid(1, "STAND")
