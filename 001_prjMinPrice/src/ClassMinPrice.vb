@@ -354,11 +354,10 @@ Friend Class ClassMinPrice
 	'演算子の優先順位→小
 	Private Function GetRBPriority(ByVal s As String) As Short 'Ｌ：演算子の優先順位
 		On Error Resume Next
-		'演算子の場合一番優先順位の低い"="を0として優先度をつける
+		' Operators rank from ")" at 10 upward. An "=" here is a comparison, because MakeVariable has
+		' already taken the assignment's "NAME =" away.
 		'演算子以外（すべて数字とする）の場合
 		Select Case UCase(Trim(s))
-			Case "="
-				GetRBPriority = 0
 			Case ")"
 				GetRBPriority = 10
 			Case "OR"
@@ -583,6 +582,14 @@ Friend Class ClassMinPrice
 								l_sTempStack(l_lStackCount - 2) = 0
 							End If
 							l_lStackCount = l_lStackCount - 1
+						Case "<>"
+							If l_lStackCount - 2 < 0 Then Exit For
+							If (ThatsNullNum(l_sTempStack(l_lStackCount - 2), 0) <> ThatsNullNum(l_sTempStack(l_lStackCount - 1), 0)) Then
+								l_sTempStack(l_lStackCount - 2) = -1
+							Else
+								l_sTempStack(l_lStackCount - 2) = 0
+							End If
+							l_lStackCount = l_lStackCount - 1
 						Case "<"
 							If l_lStackCount - 2 < 0 Then Exit For
 							If CBool(ThatsNullNum(ThatsNullNum(l_sTempStack(l_lStackCount - 2), 0) < ThatsNullNum(l_sTempStack(l_lStackCount - 1), 0), 0)) Then
@@ -683,7 +690,7 @@ Friend Class ClassMinPrice
 					End If
 				End If
 			Next i2
-			muSub(i1).cCheckPrice = GetHeadData(GetHeadName2Recode(muSub(i1).sCompareIndex), "", mnMitIndex(1))
+			muSub(i1).cCheckPrice = GetHeadData(GetHeadName2Recode(muSub(i1).sCompareIndex), IIf(GetHeadName2Recode(muSub(i1).sCompareIndex) = "2999", "2010", ""), mnMitIndex(1))
 			muSub(i1).cCalcPrice = GetVariableData("答え")
 			' The rule passes when the estimate total and the calculated answer satisfy the stored
 			' operator: a total of 5,000,000 ">=" an answer of 4,800,000 passes. Only these four

@@ -337,4 +337,19 @@ Public Class MinPriceJobTests
 		Assert.Equal({"1001", "796000", "716400.0", "△ 注意"}, {c.GetData("CompareTargetRecode", 1), c.GetData("TargetPrice", 1), c.GetData("CalcPrice", 1), c.GetData("Answer", 1)})
 	End Sub
 
+	<Fact>
+	Sub ClassMinPrice_ComparesInsideIfAndWithTheWholeSiteManagementTotal()
+		Dim c As New ClassMinPrice
+		c.SetHeadData("1001", 796000D, 0D, 0D, 0D)
+		c.SetHeadData("2999", 3385000D, 0D, 0D, 0D)
+		c.SetHeadData("2010", 100000D, 0D, 0D, 0D)
+		' = inside the brackets of an IF is a comparison, and so is <>.
+		c.SetData("Formula", 0, "答え=IF(共通仮設費率分=796000,1,2)+IF(共通仮設費率分=1,10,20)+IF(共通仮設費率分<>796000,100,200)")
+		c.SetData("TargetIndex", 0, "現場管理費計")
+		c.SetData("CompareFormula", 0, ">=")
+		Assert.Equal("", c.Calc())
+		' 現場管理費計 is 2999 and 2010 together, as a formula reads it too.
+		Assert.Equal({"221", "3485000"}, {c.GetData("CalcPrice", 1), c.GetData("TargetPrice", 1)})
+	End Sub
+
 End Class
