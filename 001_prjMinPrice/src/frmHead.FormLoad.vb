@@ -116,7 +116,8 @@ ErrorGoto:
         If VB.Err.Number <> 32755 Then
             MsgBox("エラーが発生しました。" & vbCrLf & VB.Err.Number & vbCrLf & VB.Err.Description)
         End If
-        If gclsDbWork.ConnectionPath.Length > 0 Then
+        ' Len, because the instance made after the close above has no path yet.
+        If Len(gclsDbWork.ConnectionPath) > 0 Then
             gclsDbWork.ConnectionClose("", True)
             gclsDbWork.ConnectionDispose()
             gclsDbWork = Nothing
@@ -124,12 +125,8 @@ ErrorGoto:
             gclsDbWork = New classHandleDatabase
         End If
 
-        ' After a failure the work database is replaced by a fresh copy of the empty template, so
-        ' unsaved work is lost.
-        If System.IO.File.Exists(gLpDbPath(1) & "LpWorkMinPrice.mdb") Then
-            Call DeleteFile10Times(gLpDbPath(1) & "LpWorkMinPrice.mdb")
-        End If
-
+        ' After a failure the work database is opened again as it is, so the work goes on. Only a
+        ' missing work database is replaced by a copy of the empty template.
         If System.IO.File.Exists(gLpDbPath(1) & "LpWorkMinPrice.mdb") = False Then
             System.IO.File.Copy(gLpDbPath(1) & "LpEmptyMinPrice.mdb", gLpDbPath(1) & "LpWorkMinPrice.mdb")
         End If

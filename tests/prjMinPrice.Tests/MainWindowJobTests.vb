@@ -62,20 +62,34 @@ Public Class MainWindowJobTests
 	Sub 保存_呼び出し_BringBackTheSettingsTheGridsAndTheAmounts()
 		Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "見積" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".MLMP")
 		Dim saved As String = Nothing, cleared As String = Nothing, loaded As String = Nothing
+		Dim dialogs As Integer, failure As String = Nothing, books As Integer
 		Try
 			Dim w = MainWindow.Run(Sub(frm)
 									   frm.cmdConstInfo.PerformClick()
 									   frm.cmdExpMain.PerformClick()
 									   saved = Shown(frm)
+									   ' The first save goes where no file can be made; the work stays as it was.
+									   frm.cmdSave.PerformClick()
+									   books = prjMinPrice.gclsDbWork.DataTable("SELECT * FROM LpExp_Book").Rows.Count
 									   frm.cmdSave.PerformClick()
 									   frm.cmdInit.PerformClick()
 									   cleared = Shown(frm)
 									   frm.cmdLoad.PerformClick()
 									   loaded = Shown(frm)
 								   End Sub,
-								   Function(f) Estimate(f, "20000500", 1) OrElse MainWindow.FileDialog(f, file) OrElse MainWindow.Press(f, "Yes"))
+								   Function(f)
+									   If Estimate(f, "20000500", 1) Then Return True
+									   If f.GetType().FullName.Contains("DialogForm") Then
+										   dialogs += 1
+										   Return MainWindow.FileDialog(f, If(dialogs = 1, "/proc/見積.MLMP", file))
+									   End If
+									   If failure Is Nothing AndAlso MainWindow.Press(f, "OK") Then failure = f.Text : Return True
+									   Return MainWindow.Press(f, "Yes")
+								   End Function)
 
 			Assert.Empty(w.Unanswered)
+			Assert.NotNull(failure)
+			Assert.True(books > 0)
 			' 予定価格 20,000,500 (税抜) is not reachable to the yen: the difference goes to 一般管理費等 (LpExp), the direct
 			' cost found is kept in Public; both must come back for the same amounts.
 			Assert.Contains("1000=直接工事費 11,888,792", saved)
