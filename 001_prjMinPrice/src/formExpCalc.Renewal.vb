@@ -36,10 +36,9 @@ Partial Friend Class formExpCalc
                                 & IIf(chk輸送.CheckState = CheckState.Checked, 1, 0) & " WHERE [Big] = " & meExpTemp & " AND [Mdl]=" & 11 & " And [Kind]=-1")
 
             Case mdlMe.genumExpDisp.eDouro
-                ' If nothing is selected, SelectedIndex is -1 and Items.Item throws. Control then
-                ' goes to L0, so the rate, rounding, tax and breakdown saves below do not run.
+                ' With nothing selected, 0 is saved, as for cboDaitoshi above.
                 gclsDbExp.Execute("UPDATE ExpOption SET Result=" _
-                    & mdlProc.ThatsNull(cboDouroIji.Items.Item(cboDouroIji.SelectedIndex).ItemData) & " WHERE [Big] = " & meExpTemp & " AND [Mdl]=" & 14 & " And [Kind]=-1")
+                    & mdlProc.GetComboSelectItemData(cboDouroIji, 0) & " WHERE [Big] = " & meExpTemp & " AND [Mdl]=" & 14 & " And [Kind]=-1")
         End Select
         ' Tag "1" marks that this checkbox applies to the current template. Both Mdl 33 and 34
         ' receive the same checked value.
