@@ -121,11 +121,11 @@ Partial Friend Class frmHead
             With _GridHead_0
                 If eTaget = genumOptMain.eKousyu Then
                     If .Rows(LoopCountX).Visible = True Then
-                        ' The stored flag is the inverse of the row's visibility, unlike
-                        ' gSave_工種内訳書, which stores it as is. Other targets do not set it here.
-                        gclsDataHead.表示 = False
-                    Else
+                        ' The stored flag is the row's visibility, as gSave_工種内訳書 stores it.
+                        ' Other targets do not set it here.
                         gclsDataHead.表示 = True
+                    Else
+                        gclsDataHead.表示 = False
                     End If
                 End If
 

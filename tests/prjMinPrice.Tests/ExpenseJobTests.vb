@@ -100,6 +100,7 @@ Public Class ExpenseJobTests
 	<Fact>
 	Sub 経費条件_ShowsTheExpensesOfTheChosenConditionsAndCancelKeepsThem()
 		Dim a As New Answers, shownAfterOK As Dictionary(Of String, String) = Nothing, book As String = Nothing, afterCancel As Dictionary(Of String, String) = Nothing
+		Dim shownFlags As New List(Of Boolean)
 		a.Add(Of prjMinPrice.dlgInfo)(Sub(d) Info(d, "10000000", 0, 0))
 		Expense(a, 0, Sub(d)
 						  Pick(d.grid工種区分, 2)           ' 道路改良工事: 250 × 10,000,000^-0.2 = 9.95%
@@ -121,6 +122,14 @@ Public Class ExpenseJobTests
 								   frm.cmdExpMain.PerformClick()
 								   shownAfterOK = Shown(frm)
 								   book = frm.lblExpMain.Text
+								   ' The breakdown kept for the target price (head -1) stores each row's visibility as 表示. Its
+								   ' search sorts, as the program's own (ExpWordDisp) does after RemainPos.
+								   prjMinPrice.gclsDataHead.RemainPos()
+								   prjMinPrice.gclsDataHead.FindFirstHeadNo(-1)
+								   Do While prjMinPrice.gclsDataHead.NoMatch = 0
+									   shownFlags.Add(prjMinPrice.gclsDataHead.表示 = frm._GridHead_0.Rows(prjMinPrice.gclsDataHead.ID).Visible)
+									   prjMinPrice.gclsDataHead.FindNextHeadNo(-1)
+								   Loop
 								   frm.cmdExpMain.PerformClick()
 								   afterCancel = Shown(frm)
 							   End Sub, AddressOf a.Answer)
@@ -137,6 +146,8 @@ Public Class ExpenseJobTests
 		Assert.Equal("合計 20,337,900", shownAfterOK("5000"))
 		Assert.StartsWith("工種区分：道路改良工事" & vbCrLf & "工事場所区分：市街地" & vbCrLf & "前払金支出割合区分：0%から25%以下" & vbCrLf & "契約保証：金銭的保証を必要とする場合", book)
 		Assert.Equal(shownAfterOK, afterCancel)
+		Assert.NotEmpty(shownFlags)
+		Assert.DoesNotContain(False, shownFlags)
 	End Sub
 
 	<Fact>
