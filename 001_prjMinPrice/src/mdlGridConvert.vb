@@ -202,9 +202,19 @@ Module mdlGridConvert
                 For sc = c1 To c2
                     cr = grid.GetCellRange(sr, sc)
                     If Not cr.Style Is Nothing Then
-                        ' This clears the back colour on the shared named style, so every cell
-                        ' with the same style name loses it.
-                        cr.Style.Clear(StyleElementFlags.BackColor)
+                        ' Styles are shared by name, so the cell is given the style named by its
+                        ' other elements instead of clearing the shared one.
+                        Dim sCellStyleName As String = ""
+                        For Each sElement As String In Split(cr.Style.Name.ToUpper, "_")
+                            Select Case True
+                                Case sElement.StartsWith("LEVEL"), sElement = "NIDAN", sElement.StartsWith("BC:")
+                                Case Else
+                                    sCellStyleName = sCellStyleName & "_" & sElement
+                            End Select
+                        Next
+                        sCellStyleName = SortStyleName(sCellStyleName)
+                        cr.Style = Nothing
+                        If sCellStyleName.Length > 0 Then SetGridStyle(grid, sr, sc, sCellStyleName)
                     End If
                 Next
             Next
@@ -1013,9 +1023,11 @@ End Sub
             ' puts the line on the last pixel column inside.
             mx = e.Bounds.Right - cGDICustomTool.Width  '描画開始ｘ座標設定
 
-            ' Dash length and gap are both one eighth of the cell height, stored as an Integer.
-            ' Example: a 24 px row gives 3, so dashes cover Top+3 to 6, Top+9 to 12, and so on.
+            ' Dash length and gap are both one eighth of the cell height, stored as an Integer, and
+            ' at least 1 pixel. Example: a 24 px row gives 3, so dashes cover Top+3 to 6, Top+9 to
+            ' 12, and so on.
             y1 = (e.Bounds.Bottom - e.Bounds.Top) / 8          '描画周期
+            If y1 < 1 Then y1 = 1
             my = e.Bounds.Top + y1                                          '描画開始Y座標設定
 
             '縦ドット線の描画
@@ -1194,9 +1206,8 @@ End Sub
                     cr = grid.GetCellRange(sr, sc)
                     If Not cr.Style Is Nothing Then
                         ' cr.Style can be a named style shared with other cells through
-                        ' SetGridStyle, so clearing it changes all of them. The style stays
-                        ' assigned and stays registered in grid.Styles under its old name.
-                        cr.Style.Clear()
+                        ' SetGridStyle, so only this cell lets go of it.
+                        cr.Style = Nothing
                     End If
                 Next
             Next
