@@ -225,6 +225,7 @@ GoError:
         Public sTargetUnitFormula As String
         Public sTargetPriceFormula As String
         Public sTargetOutlineFormula As String 'Pack/$STAND
+        Public sTargetOutline As String
         Public sTargetStandardPriceFormula As String     'User:15,19,2/C:$ANSWER/$STAND SxB"&"NEXTCodeXN"+"
         Public sTargetNewStandardCode As String
         ''' <summary>
@@ -260,6 +261,7 @@ GoError:
             sTargetUnitFormula = ""
             sTargetPriceFormula = ""
             sTargetOutlineFormula = ""
+            sTargetOutline = ""
             sTargetStandardPriceFormula = ""
             'ソレプロ数値リスト
             sTargetNewStandardCode = ""

@@ -8,8 +8,8 @@ Partial Public Class formPackageSpe
 	Inherits System.Windows.Forms.Form
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
-        ' Errors do not stop this handler: a failing statement is skipped, the following steps
-        ' still run, and Err is cleared at the end.
+        ' Until the transaction begins, a failing statement is skipped and the following steps
+        ' still run.
         On Error Resume Next
 
         Dim i As Integer
@@ -175,6 +175,9 @@ Partial Public Class formPackageSpe
 
         '既に登録してあるときは消す
         gclsDbVal.BeginTrans()
+        ' From here a failing step rolls the whole transaction back and is reported, and the
+        ' dialog stays open.
+        On Error GoTo ErrorRollback
 
         ' Any record and lines already stored under the new code are removed first, so a repeat
         ' run replaces them. These deletes and all later writes fall inside the transaction
@@ -390,7 +393,7 @@ Partial Public Class formPackageSpe
                                                 sNewCode = mudObjects(j).sTargetNewStandardCode
                                             End If
                                             If mudObjects(j).sTargetOutlineFormula.Length > 0 Then
-                                                sOutline = mudObjects(j).sTargetOutlineFormula
+                                                sOutline = mudObjects(j).sTargetOutline
                                             End If
                                         End If
                                 End Select
@@ -433,6 +436,10 @@ Partial Public Class formPackageSpe
         msResultCode = sNewValCode
 
         If Err.Number Then Err.Clear()
+        Exit Sub
+ErrorRollback:
+        gclsDbVal.Rollback()
+        MsgBox(Err.Description, MsgBoxStyle.Critical, "エラーメッセージ")
     End Sub
 
     ''' <summary>

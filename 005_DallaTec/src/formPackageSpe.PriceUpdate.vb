@@ -143,7 +143,7 @@ Partial Public Class formPackageSpe
 
                             If mudObjects(i).sTargetOutlineFormula.Length > 0 Then
                                 With CType(mudObjects(i).objSelf, Label)
-                                    mudObjects(i).sTargetOutlineFormula = CalcFormula(mudObjects(i).sTargetOutlineFormula, _
+                                    mudObjects(i).sTargetOutline = CalcFormula(mudObjects(i).sTargetOutlineFormula, _
                                                             ThatsNullNum(fg.Item(nRow, "PRICE")), _
                                                             ThatsNull(.Text), _
                                                             ThatsNull(fg.Item(nRow, "STAND")), _

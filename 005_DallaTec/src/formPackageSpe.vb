@@ -203,6 +203,7 @@ Partial Public Class formPackageSpe
                                     mudObjects(i).sTargetPriceFormula = sOtherInfo
                                 Case "OUTLINEFORMULA", "FORMULAOUTLINE"
                                     mudObjects(i).sTargetOutlineFormula = sOtherInfo
+                                    mudObjects(i).sTargetOutline = sOtherInfo
                                 Case "STANDARDPRICEFORMULA", "FORMULASTANDARDPRICE"
                                     mudObjects(i).sTargetStandardPriceFormula = sOtherInfo
                                     'cri list property
