@@ -32,6 +32,8 @@ Partial Friend Class formSpe
         gClsSpe.G_ProgressProc(gsSpeCode, "代価表を作成中...")
 
         gclsDbVal.BeginTrans()
+        ' A failing step rolls the whole price table back and is reported.
+        On Error GoTo ErrorRollback
         ' Control type 12 must come before type 13 in this loop, because type 12 sets sZappi2,
         ' which names the detail table that type 13 writes to.
         For Ctr = 0 To mnAlready
@@ -202,6 +204,11 @@ Partial Friend Class formSpe
 
         gClsSpe.G_ProgressProc(gsSpeCode, "")
         If Err.Number Then Err.Clear()
+        Exit Sub
+ErrorRollback:
+        gclsDbVal.Rollback()
+        MsgBox(Err.Description, MsgBoxStyle.Critical, "エラーメッセージ")
+        gClsSpe.G_ProgressProc(gsSpeCode, "")
     End Sub
     Private Sub gridCri_AfterRowColChange(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1FlexGrid.RangeEventArgs)
         Dim objGrid As C1.Win.C1FlexGrid.C1FlexGrid = DirectCast(eventSender, C1.Win.C1FlexGrid.C1FlexGrid)

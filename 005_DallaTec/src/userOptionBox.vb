@@ -108,8 +108,8 @@ Friend Class userOptionBox
     End Property
     Public ReadOnly Property ItemText(ByVal nListIndex As Integer) As String
         Get
-            ' Returns text of selected item
-            Return (CStr(Me.opt(mnListIndex).Text.ToString))
+            ' Returns text of the item at nListIndex
+            Return (CStr(Me.opt(nListIndex).Text.ToString))
         End Get
     End Property
     Public ReadOnly Property ListCount() As Integer
@@ -133,7 +133,7 @@ Friend Class userOptionBox
 
         End Set
     End Property
-    Private Sub opt_Click(ByVal sender As Object, ByVal e As EventArgs) Handles optTemp.Click
+    Private Sub opt_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim i As Integer
         For i = 0 To mnItemCount - 1
             If sender Is opt(i) Then
@@ -155,6 +155,9 @@ Friend Class userOptionBox
 
         'Clear the contents of the control
         mnItemCount = 0
+        For nNdx As Integer = 0 To mnMAXITEMS
+            mbItemEnabled(nNdx) = True
+        Next nNdx
         Me.Height = 0
 
         If Err.Number <> 0 Then

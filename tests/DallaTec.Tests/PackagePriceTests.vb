@@ -58,4 +58,39 @@ Public Class PackagePriceTests
         Assert.Equal(0, host.Rows("LpVal", "SELECT Code FROM Val010 WHERE LENGTH(Code)=120").Count)
     End Sub
 
+    <Fact>
+    Sub PackageOK_AWriteThatFails_IsReportedWritesNothingAndKeepsTheWindow()
+        Dim host As New H
+        host.Execute("LpVal", "DROP TABLE Val010s")
+        Dim bReported As Boolean
+        Dim sCode As String = host.ShowForm("P1", VAL, "",
+            H.Wait(Function() Shown(Of formPackageSpe)() IsNot Nothing, Sub() H.Named(Shown(Of formPackageSpe)(), "cmdOK").PerformClick()),
+            H.Wait(Function() H.OpenForm("エラーメッセージ") IsNot Nothing,
+                   Sub()
+                       bReported = True
+                       H.OpenForm("エラーメッセージ").Controls.OfType(Of Button)().First().PerformClick()
+                   End Sub),
+            H.Wait(Function() H.OpenForm("エラーメッセージ") Is Nothing AndAlso Shown(Of formPackageSpe)() IsNot Nothing, Sub() H.Named(Shown(Of formPackageSpe)(), "cmdCancel").PerformClick()))
+
+        Assert.True(bReported)
+        Assert.Equal("-2", sCode)
+        Assert.Equal(0, host.Rows("LpVal", "SELECT Code FROM Val010 WHERE LENGTH(Code)=120").Count)
+    End Sub
+
+    <Fact>
+    Sub OptionBox_ItemsComeEnabled_ItemTextReadsTheIndexGiven_AClickIsOneButtonClick()
+        Using box As New userOptionBox
+            box.AddItem("カッター")
+            box.AddItem("ワイヤーソー")
+            Dim nClicks As Integer
+            AddHandler box.ButtonClick, Sub() nClicks += 1
+            Dim buttons As List(Of RadioButton) = box.Controls.OfType(Of RadioButton)().ToList()
+            H.Click(buttons.Single(Function(b) b.Text = "ワイヤーソー"))     'the one added last
+
+            Assert.Equal({True, True}, buttons.Select(Function(b) b.Enabled))
+            Assert.Equal(1, nClicks)
+            Assert.Equal({"カッター", "ワイヤーソー"}, {box.ItemText(0), box.ItemText(box.ListIndex)})
+        End Using
+    End Sub
+
 End Class

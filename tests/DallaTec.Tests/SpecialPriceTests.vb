@@ -43,6 +43,22 @@ Public Class SpecialPriceTests
     End Sub
 
     <Fact>
+    Sub NewSheetOK_AWriteThatFails_IsReportedAndLeavesNoPartOfThePriceTable()
+        Dim host As New H
+        host.Execute("LpVal", "DROP TABLE Val010s")
+        Dim bReported As Boolean
+        Dim sCode As String = host.ShowForm(SPE, VAL, "", AnswerAndOK(),
+            H.Wait(Function() H.OpenForm("エラーメッセージ") IsNot Nothing,
+                   Sub()
+                       bReported = True
+                       H.OpenForm("エラーメッセージ").Controls.OfType(Of Button)().First().PerformClick()
+                   End Sub))
+
+        Assert.True(bReported)
+        Assert.Equal(0, host.Rows("LpVal", "SELECT Code FROM Val010 WHERE Code='" & sCode & "'").Count)
+    End Sub
+
+    <Fact>
     Sub Cancel_ReturnsMinus2AndWritesNothing()
         Dim host As New H
         Dim sCode As String = host.ShowForm(SPE, VAL, "", H.Wait(Function() H.Sheet(1) IsNot Nothing, Sub() H.Named(H.Sheet(1), "cmdCancel").PerformClick()))
