@@ -117,7 +117,7 @@ Public Class XlsWorker
 	''' <returns>処理戻り値</returns>
 	''' <remarks>データベースファイルはあらかじめ作成しておくこと!!</remarks>
 	Function XlsToMdb(ByVal sFileFullName As String, ByVal sDbWorkPath As String, Optional ByVal sDefPath As String = "", Optional ByRef lFlg As Integer = 0) As Integer
-		On Error Resume Next
+		On Error GoTo ErrorHandler
 		
 		Dim xlsObj As Object
 		Dim i As Integer
@@ -270,6 +270,14 @@ Public Class XlsWorker
 		Else
 			Err.Clear()
 		End If
+		Exit Function
+
+ErrorHandler:
+		' A failed conversion returns the error's number, never the 0 of success. Excel is closed.
+		XlsToMdb = Err.Number
+		Call CloseXls(xlsApp, xlsBook)
+		gclsXls = Nothing
+		Err.Clear()
 	End Function
 	
 	''' <summary>
@@ -559,7 +567,7 @@ Public Class XlsWorker
 	''' <returns>処理戻り値</returns>
 	''' <remarks>データベースファイルはあらかじめ作成しておくこと!!</remarks>
 	Function CsvToMdb(ByVal sFileFullName As String, ByVal sDbWorkPath As String, Optional ByVal sDefPath As String = "", Optional ByRef lFlg As Integer = 0) As Integer
-		On Error Resume Next
+		On Error GoTo ErrorHandler
 		
 		Dim xlsObj As Object
 		Dim i As Integer
@@ -683,5 +691,12 @@ Public Class XlsWorker
 		Else
 			Err.Clear()
 		End If
+		Exit Function
+
+ErrorHandler:
+		' A failed conversion returns the error's number, never the 0 of success.
+		CsvToMdb = Err.Number
+		gclsXls = Nothing
+		Err.Clear()
 	End Function
 End Class

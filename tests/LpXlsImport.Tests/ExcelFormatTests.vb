@@ -33,6 +33,27 @@ Public Class ExcelFormatTests
 	End Sub
 
 	<Fact>
+	Sub AWorkDatabaseThatCannotBeWritten_ReturnsTheErrorNotSuccess()
+		Dim s As New Sheet("内訳書")
+		s(2, 2) = "工事区分・工種・種別"
+		s(3, 2) = "・・・・直接工事費"
+		s(4, 2) = "以上"
+		Dim book As String = BookPath("9440002\書けない.xlsx")
+		WriteXlsx(book, s)
+		Dim db As String = IO.Path.Combine(IO.Path.GetTempPath(), "LpXlsImportTests-" & Guid.NewGuid().ToString("N") & ".mdb")
+		IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WorkDb.mdb"), db)
+		Using con As New System.Data.OleDb.OleDbConnection
+			con.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db
+			con.Open()
+			Using cmd As New System.Data.OleDb.OleDbCommand("DROP TABLE PdfStreamTj", con)
+				cmd.ExecuteNonQuery()
+			End Using
+		End Using
+		Assert.NotEqual(0, New LpXlsImport.XlsWorker().XlsToMdb(book, db, "9440002_大分県 総務部 振興局_見積参考資料(内訳書)"))
+		IO.File.Delete(db)
+	End Sub
+
+	<Fact>
 	Sub Aomori9020009_Summary()
 		Dim s As New Sheet("工事数量総括表")
 		s(4, 1) = "道路改良" & vbLf & vbLf & vbLf & "ﾚﾍﾞﾙ 1"
