@@ -265,11 +265,6 @@ Public Class XlsWorker
 		End If
 		
 		XlsToMdb = lRet
-		
-		If Err.Number = 0 Then
-		Else
-			Err.Clear()
-		End If
 		Exit Function
 
 ErrorHandler:
@@ -686,11 +681,6 @@ ErrorHandler:
 		End If
 		
 		CsvToMdb = lRet
-		
-		If Err.Number = 0 Then
-		Else
-			Err.Clear()
-		End If
 		Exit Function
 
 ErrorHandler:

@@ -434,8 +434,6 @@ Partial Public Class formPackageSpe
         Me.DialogResult = DialogResult.OK
         ' msResultCode is set only after the commit.
         msResultCode = sNewValCode
-
-        If Err.Number Then Err.Clear()
         Exit Sub
 ErrorRollback:
         gclsDbVal.Rollback()

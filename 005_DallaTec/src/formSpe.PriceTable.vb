@@ -203,7 +203,6 @@ Partial Friend Class formSpe
         gclsDbVal.CommitTrans()
 
         gClsSpe.G_ProgressProc(gsSpeCode, "")
-        If Err.Number Then Err.Clear()
         Exit Sub
 ErrorRollback:
         gclsDbVal.Rollback()
